@@ -1,0 +1,8 @@
+Imports Galdetec.Data.App
+Namespace Integrations.Messaging.Emitter
+    Public Class message
+        Inherits Galdetec.Data.App.Messaging.message
+
+
+    End Class
+End Namespace

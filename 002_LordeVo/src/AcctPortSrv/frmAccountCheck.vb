@@ -1,0 +1,151 @@
+Namespace AcctPortSrv
+Partial Public Class frmAccountCheck
+
+    ''' <summary>
+    ''' Shared so btnContinue_Click can show the setup text after the warning.
+    ''' </summary>
+    Public Shared t1 As String
+
+    Private Sub frmAccountCheck_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        t1 = "In order to ensure that this instance of the Sync software is always bound to a "
+        t1 = t1 & "single QuickBooks company file, you must specify an existing QuickBooks "
+        t1 = t1 & "account that will not be deleted.  Each time this application loads or attempts "
+        t1 = t1 & "to synchronize with QuadeTo.com, it will verify that this account exists." & vbCrLf & vbCrLf
+        t1 = t1 & "We recommend using ""Accounts Payable"" or some account that will likely never be "
+        t1 = t1 & "deleted from the company file."
+
+        Dim t2 As String = "WARNING!!!!! " & vbCrLf & vbCrLf
+        t2 = t2 & "The QuickBooks file you are currently running does NOT appear to be the file "
+        t2 = t2 & "you have linked with your QuadeTo.com account. " & vbCrLf & vbCrLf
+        t2 = t2 & "We HIGHLY recommend that you DO NOT continue unless you are absolutely sure "
+        t2 = t2 & "that you are using the correct Company File." & vbCrLf & vbCrLf
+        t2 = t2 & "Using a different Company File than the original can cause your QuickBooks file to become "
+        t2 = t2 & "populated with another file's data." & vbCrLf & vbCrLf
+        t2 = t2 & "AT A MINIMUM - BACKUP YOUR QUICKBOOKS FILE FIRST!"
+
+        ' When the flag is False, the setup text shows and loading starts. Otherwise the mismatch
+        ' warning waits for Continue or Cancel.
+        If Form1.flag_account_check = False Then
+            label1.Text = t1
+            lblStatus.Visible = True
+            pbar1.Visible = True
+            Timer1.Enabled = True
+        Else
+            label1.Text = t2
+            btnCancel.Visible = True
+            btnContinue.Visible = True
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Selection sort over the second dimension. sortBy picks the row in the first dimension to
+    ''' compare, and each swap moves a whole column. Numeric data ends up largest first, while
+    ''' strings and dates end up smallest first.
+    ''' </summary>
+    Public Function fSortArray(ByVal arToSort As Array, ByVal sortBy As Integer, ByVal compareDates As Boolean, ByVal IsNumericData As Boolean) As Array
+        Dim iLast As Integer
+        Dim iCurrent As Integer
+        Dim iPosition As Integer
+        Dim iSwap As Integer
+        Dim sFirst As String
+        Dim sCurrent As String
+        Dim sHoldValue As String
+        iLast = UBound(arToSort, 2)
+        For iPosition = 0 To iLast
+            sFirst = arToSort(sortBy, iPosition)
+            sHoldValue = iPosition
+            For iCurrent = iPosition + 1 To UBound(arToSort, 2)
+                If compareDates = False Then
+                    If IsNumericData = True Then
+                        If CInt(arToSort(sortBy, iCurrent)) > CInt(sFirst) Then
+                            sFirst = arToSort(sortBy, iCurrent)
+                            sHoldValue = iCurrent
+                        End If
+                    Else
+                        If StrComp(arToSort(sortBy, iCurrent), sFirst) < 0 Then
+                            sFirst = arToSort(sortBy, iCurrent)
+                            sHoldValue = iCurrent
+                        End If
+                    End If
+                Else
+                    ' If the current minimum is not a date, the whole sort restarts as a string or
+                    ' numeric sort. This check runs only when a later column exists.
+                    If Not IsDate(sFirst) Then
+                        Return fSortArray(arToSort, sortBy, False, IsNumericData)
+                    End If
+                    ' A positive day difference means the current date is earlier than sFirst. For
+                    ' example, current 1/2 and sFirst 1/5 gives 3.
+                    If DateDiff("d", arToSort(sortBy, iCurrent), sFirst) > 0 Then
+                        sFirst = arToSort(sortBy, iCurrent)
+                        sHoldValue = iCurrent
+                    End If
+                End If
+            Next iCurrent
+            ' sHoldValue holds a column index as a string, so it is converted before comparing.
+            If CDbl(sHoldValue) <> iPosition Then
+                For iSwap = 0 To UBound(arToSort, 1)
+                    sCurrent = arToSort(iSwap, sHoldValue)
+                    arToSort(iSwap, sHoldValue) = arToSort(iSwap, iPosition)
+                    arToSort(iSwap, iPosition) = sCurrent
+                Next iSwap
+            End If
+        Next iPosition
+        Return arToSort
+    End Function
+
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' The timer is disabled first so accounts load only once per enable.
+        Timer1.Enabled = False
+        lblStatus.Text = "Loading Accounts..."
+        ' The repaint shows the status text before Load_Accounts runs in this handler.
+        Me.Refresh()
+        Load_Accounts()
+
+    End Sub
+
+    Private Sub combo_account_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_account.TextChanged
+        If Combo_account.SelectedIndex = 0 Then
+            Button1.Enabled = False
+        Else
+            Button1.Enabled = True
+        End If
+    End Sub
+
+    Private Sub combo_account_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_account.SelectedIndexChanged
+        ' The first entry and -1 (no selection) both keep Save disabled.
+        If Combo_account.SelectedIndex <> 0 And Combo_account.SelectedIndex <> -1 Then
+            Button1.Enabled = True
+        Else
+            Button1.Enabled = False
+        End If
+    End Sub
+
+    Private Sub Combo_account_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Combo_account.Click
+        Combo_account.DroppedDown = True
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Form1.NIcon.Dispose()
+        Form1.Quit_App()
+    End Sub
+
+    Private Sub btnContinue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnContinue.Click
+        btnCancel.Visible = False
+        btnCancel2.Visible = True
+        btnContinue.Visible = False
+        label1.Text = t1
+        lblStatus.Visible = True
+        pbar1.Visible = True
+        Label2.Visible = True
+        Combo_account.Visible = True
+        Button1.Visible = True
+        Timer1.Enabled = True
+    End Sub
+
+    Private Sub btnCancel2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel2.Click
+        Form1.NIcon.Dispose()
+        Form1.Quit_App()
+    End Sub
+End Class
+End Namespace
