@@ -1,6 +1,6 @@
 Namespace Integrations.Payments.QBPayments.ACH
     Public Class Settings
-        Inherits Galdetec.Data.Payments.PayMethodSettings
+        Inherits Global.Galdetec.Data.Payments.PayMethodSettings
         ''' <summary>
         ''' This is a public field, not a property, so code that reflects only over properties will
         ''' not see it.

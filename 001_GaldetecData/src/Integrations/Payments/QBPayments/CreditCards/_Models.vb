@@ -1,6 +1,6 @@
 Namespace Integrations.Payments.QBPayments.CreditCards
     Public Class Settings
-        Inherits Galdetec.Data.Payments.PayMethodSettings
+        Inherits Global.Galdetec.Data.Payments.PayMethodSettings
         ''' <summary>
         ''' Like storeAccounts, this is a field, so reflection that looks only at properties skips
         ''' it.

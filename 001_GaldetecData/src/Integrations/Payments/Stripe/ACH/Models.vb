@@ -14,7 +14,7 @@ End Class
 ''' Holds live and test key pairs together. storeBankAccounts is False unless set.
 ''' </summary>
 Public Class Settings
-    Inherits Galdetec.Data.Payments.PayMethodSettings
+    Inherits Global.Galdetec.Data.Payments.PayMethodSettings
     Public Property storeBankAccounts As Boolean
     Public Property live_secretKey As String
     Public Property live_publicKey As String
@@ -27,7 +27,7 @@ Namespace Integrations.Payments.Stripe.CreditCards
 ''' Each card-brand flag is independent and is False until set, as is storeCards.
 ''' </summary>
 Public Class Settings
-    Inherits Galdetec.Data.Payments.PayMethodSettings
+    Inherits Global.Galdetec.Data.Payments.PayMethodSettings
     Public Property storeCards As Boolean
     Public Property live_secretKey As String
     Public Property live_publicKey As String
