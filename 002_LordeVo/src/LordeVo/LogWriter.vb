@@ -30,6 +30,14 @@ Public Class LogWriter
         End Try
     End Sub
 
+    Private Function twodigitmonth(ByVal month_num As Integer) As String
+        Return month_num.ToString("00")
+    End Function
+
+    Private Function twodigitday(ByVal day_num As Integer) As String
+        Return day_num.ToString("00")
+    End Function
+
     Public Property logPath() As String
         Get
             logPath = Me.mvarLogPath

@@ -171,9 +171,9 @@ Partial Public Class MainWindow
             With newSyncSchedule
                 .scheduleName = "Default"
                 .isActive = True
-                .scheduleType = syncScheduleType.Intervaled
+                .scheduleType = Galdetec.Data.Integrations.Accounting.QBD.Sync.syncScheduleType.intervals
                 ' A full day, 00:00 to 23:59, so interval syncs are not limited to a time window.
-                .syncTimeRange.SyncTimeRangeType = syncValidTimeRangeType.NoRange
+                .syncTimeRange.SyncTimeRangeType = syncValidTimeRangeType.allDay
                 .syncTimeRange.startTime = "00:00"
                 .syncTimeRange.endTime = "23:59"
             End With
@@ -208,7 +208,7 @@ Partial Public Class MainWindow
             With newSyncSchedule
                 .scheduleName = "Default"
                 .isActive = True
-                .scheduleType = syncScheduleType.specificTime
+                .scheduleType = Galdetec.Data.Integrations.Accounting.QBD.Sync.syncScheduleType.specificTimes
 
                 For i = 1 To 5
                     ' The masked box shows "_" for unfilled positions. A partly typed "1_:30" or
@@ -229,7 +229,7 @@ Partial Public Class MainWindow
         Dim syncSchedJson As String
         Dim jsonObj As New Newtonsoft.Json.JsonSerializerSettings()
         jsonObj.Converters.Add(New Newtonsoft.Json.Converters.StringEnumConverter())
-        ' StringEnumConverter writes enum members by name, e.g. "Intervaled" and "minutes", not as
+        ' StringEnumConverter writes enum members by name, e.g. "intervals" and "minutes", not as
         ' numbers. The schedule is posted as a one-element list.
         syncSchedJson = JsonConvert.SerializeObject(newSched, Formatting.Indented,
         New JsonConverter() {New Newtonsoft.Json.Converters.StringEnumConverter()})
@@ -333,7 +333,7 @@ Partial Public Class MainWindow
     Public Sub setSchedulerUIElements()
         For Each mySchedule As SyncSchedule In syncMain.syncSchedules
             If mySchedule.isActive Then
-                If mySchedule.scheduleType = syncScheduleType.Intervaled Then
+                If mySchedule.scheduleType = Galdetec.Data.Integrations.Accounting.QBD.Sync.syncScheduleType.intervals Then
                     setRadioButtonChecked("syncTypeInterval", True)
                     setRadioButtonChecked("syncTypeSpecificTime", False)
                     setActiveTab("shedulerTypeTab", 0)

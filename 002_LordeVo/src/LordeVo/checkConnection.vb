@@ -85,7 +85,7 @@ Module checkConnection
             WriteLog("Checking QB Sync Service...", silent)
             ' The test-mode delay applies only during startup, when the busy indicator is meant to
             ' be seen.
-            If blnTest Then Threading.Thread.Sleep(1000)
+            If blnTest Then System.Threading.Thread.Sleep(1000)
         End If
         Dim request As WebRequest
         Dim reader As StreamReader
@@ -170,7 +170,7 @@ Module checkConnection
         mainWin.purgeLiveLog()
         If sync_key <> "" And syncState = "idle" And QBConnected = True Then
             mainWin.showPortalConnectBusy()
-            If blnTest Then Threading.Thread.Sleep(300)
+            If blnTest Then System.Threading.Thread.Sleep(300)
             Dim request As WebRequest
             Dim reader As StreamReader
             request = WebRequest.Create(syncAPIEndpoint & "checkIn?version=" & appVersion.ToString)

@@ -12,9 +12,6 @@ Public Class flyoutContent
 
     Private Delegate Sub setTestResultDelegate(loginResult As Boolean)
 
-    Private Sub cmdSaveKey()
-    End Sub
-
     Private Sub setTestResult(loginResult As Boolean)
         If Not Dispatcher.CheckAccess() Then
             ' Runs on the worker thread: Invoke hands the call to the UI thread and blocks the

@@ -93,7 +93,7 @@ Module syncTimes
         End Try
         ' The indexer adds or replaces, unlike Add in getAllSyncTimes.
         last_sync(settingName) = UTCToLocalDate(syncTime)
-        mainWin.setLastSyncData(settingName:=settingName, syncDate:=UTCToLocalDate(syncTime), vis:=vis)
+        mainWin.setLastSyncData(dataType:=settingName, lastSync:=UTCToLocalDate(syncTime), vis:=vis)
     End Sub
 
     ''' <summary>

@@ -44,9 +44,9 @@ Module trans_check_sync
 				mainRequest.GetResponse().Close()
 				mainRequest = Nothing
 			Catch ex As Exception
-				mainWin.setMDIconAttr(mainWin.venProcIcon, CType(472, PackIconKind), Brushes.Green, Visibility.Hidden)
-				mainWin.setTextBlockAttr(mainWin.venProcStatusText, Visibility.Visible, ex.Message, Brushes.Red)
-				mainWin.setVisPrg(mainWin.venPrg, Visibility.Hidden)
+				mainWin.setMDIconAttr(mainWin.chkProcIcon, CType(472, PackIconKind), Brushes.Green, Visibility.Hidden)
+				mainWin.setTextBlockAttr(mainWin.chkProcStatusText, Visibility.Visible, ex.Message, Brushes.Red)
+				mainWin.setVisPrg(mainWin.chkPrg, Visibility.Hidden)
 				mainRequest = Nothing
 
 				If singleSync Then
