@@ -1,0 +1,11 @@
+' Console start of the portal stand-in (see PortalServer.vb): Portal.exe [port] [data file].
+Module Program
+    Sub Main(ByVal args As String())
+        Dim port = If(args.Length > 0, CInt(args(0)), 8443)
+        Dim data = If(args.Length > 1, args(1), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "portal.xml"))
+        Dim server As New PortalServer
+        server.Start(port, data)
+        Console.WriteLine("Portal stand-in listening on https://localhost:" & port & "/ (data: " & data & ")")
+        Threading.Thread.Sleep(Threading.Timeout.Infinite)
+    End Sub
+End Module
