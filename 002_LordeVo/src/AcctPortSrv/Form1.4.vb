@@ -115,6 +115,11 @@ Partial Public Class Form1
     End Sub
 
     Sub WriteLog(ByVal strMessage As String)
+        ' A sync thread logs through the UI thread, which owns the controls.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of String)(AddressOf WriteLog), strMessage)
+            Exit Sub
+        End If
         ' lblStatus2 shows the message only while btnSync is disabled, which is how a single-type
         ' sync marks a run in progress.
         If btnSync.Enabled = False Then lblStatus2.Text = strMessage
@@ -196,6 +201,7 @@ Partial Public Class Form1
             successful = False
         Else
             WriteLog("Records updated successfully")
+            successful = True
         End If
 
         Return successful

@@ -54,6 +54,9 @@ Partial Public Class Form1
         ' bw1_DoWork uses this delegate to change the picture from its worker thread.
         ChangePictureVisibility = New PictureVisibilityDelegate(AddressOf Me.ChangeVisibility)
 
+        ' A stored server is read back the way txtServer_TextChanged writes it, setting web_server.
+        If My.Settings.server <> "" Then txtServer.Text = My.Settings.server
+
         ' When bolTempSetting is True, account_id is swapped only while the branding is chosen and
         ' restored right after.
         Dim bolTempSetting As Boolean = False
@@ -113,10 +116,9 @@ Partial Public Class Form1
 
         Dim j As Integer
         j = 0
-        ' Expects at least 24 items in ComboXHours. If none equals syncevery, the selection is
-        ' left as it is. Setting SelectedIndex fires SelectedIndexChanged, which writes the same
-        ' value back to syncevery.
-        For i As Integer = j To 23
+        ' If no item of ComboXHours equals syncevery, the selection is left as it is. Setting
+        ' SelectedIndex fires SelectedIndexChanged, which writes the same value back to syncevery.
+        For i As Integer = j To ComboXHours.Items.Count - 1
             If ComboXHours.Items.Item(i) = My.Settings.syncevery Then
                 ComboXHours.SelectedIndex = i
                 Exit For

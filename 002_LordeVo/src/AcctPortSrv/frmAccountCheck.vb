@@ -104,6 +104,58 @@ Partial Public Class frmAccountCheck
 
     End Sub
 
+    ''' <summary>
+    ''' Full name and ListID of each account in the combo, by combo index less one.
+    ''' </summary>
+    Private arrAccounts(,) As String
+
+    ''' <summary>
+    ''' Fills Combo_account with the company file's accounts sorted by name, after a placeholder
+    ''' entry, and shows it for the choice.
+    ''' </summary>
+    Private Sub Load_Accounts()
+        Dim qbErr As String = ""
+        Dim doc As Xml.XmlDocument = AcctPort.QBSession.Request("<AccountQueryRq><ActiveStatus>ActiveOnly</ActiveStatus></AccountQueryRq>", qbErr)
+        If doc Is Nothing Then
+            lblStatus.Text = "Unable to load accounts: " & qbErr
+            Exit Sub
+        End If
+
+        Dim rets As Xml.XmlNodeList = doc.SelectNodes("//AccountRet")
+        ReDim arrAccounts(1, rets.Count - 1)
+        For i As Integer = 0 To rets.Count - 1
+            arrAccounts(0, i) = rets(i).SelectSingleNode("FullName").InnerText
+            arrAccounts(1, i) = rets(i).SelectSingleNode("ListID").InnerText
+        Next
+        arrAccounts = fSortArray(arrAccounts, 0, False, False)
+
+        Combo_account.Items.Clear()
+        Combo_account.Items.Add("-- Select an Account --")
+        For i As Integer = 0 To rets.Count - 1
+            Combo_account.Items.Add(arrAccounts(0, i))
+        Next
+        Combo_account.SelectedIndex = 0
+
+        pbar1.Value = pbar1.Maximum
+        lblStatus.Text = rets.Count & " Accounts Loaded"
+        Label2.Visible = True
+        Combo_account.Visible = True
+        Combo_account.Enabled = True
+        Button1.Visible = True
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' Save: the chosen account binds this install to the open company file.
+        Form1.chk_account_name = arrAccounts(0, Combo_account.SelectedIndex - 1)
+        Form1.chk_account_id = arrAccounts(1, Combo_account.SelectedIndex - 1)
+        My.Settings.chk_account_name = Form1.chk_account_name
+        My.Settings.chk_account_id = Form1.chk_account_id
+        My.Settings.Save()
+        Form1.blnAccountCheckValid = True
+        Form1.flag_account_check = False
+        Me.Close()
+    End Sub
+
     Private Sub combo_account_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_account.TextChanged
         If Combo_account.SelectedIndex = 0 Then
             Button1.Enabled = False
