@@ -55,7 +55,7 @@ Public Module Harness
     ''' </summary>
     Public Sub Reset()
         Portal.Load(Path.Combine(BaseDir, "portal.xml"))
-        Dim company As String = Path.Combine(Path.GetTempPath(), "app-tests-company.xml")
+        Dim company As String = Path.Combine(Path.GetTempPath(), "app-tests-company-" & Process.GetCurrentProcess().Id & ".xml")
         File.Copy(Path.Combine(BaseDir, "company.xml"), company, True)
         Environment.SetEnvironmentVariable("QB_COMPANY_FILE", company)
 
@@ -105,7 +105,7 @@ Public Module Harness
                                     Global.My.MyProject.Forms.SplashScreen1 = Nothing
                                 End Try
                             End Sub)
-        ' The program runs under LANG=en_US.UTF-8; its last-sync dates are read in that format.
+        ' The program runs under LANG=en_US.UTF-8; its dates are shown in that format.
         t.CurrentCulture = New Globalization.CultureInfo("en-US")
         t.SetApartmentState(ApartmentState.STA)
         t.IsBackground = True

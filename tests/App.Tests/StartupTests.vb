@@ -11,7 +11,8 @@ Public Class StartupTests
     Public Sub StartupReachesTheMainWindow()
         Reset()
         PortalAccount().Active = True
-        PortalAccount().Settings("last_sync_cus") = 1767271500L
+        ' A watermark at midnight, as "Reinitialize All Data" and the reset dialog leave it.
+        PortalAccount().Settings("last_sync_cus") = Module1.DateTimeToUnixTime(New Date(2026, 1, 1))
         OnUiThread(Sub()
                        Dim f As Form1 = StartForm1()
                        Assert.True(f.Visible)
@@ -22,7 +23,7 @@ Public Class StartupTests
                        Assert.Equal("Accounts Payable", Form1.chk_account_name)
                        Assert.Equal(CompanyListID("Accounts Payable"), Form1.chk_account_id)
                        ' Last-sync dates and the heartbeat come from the portal.
-                       Assert.Equal(Module1.UnixToDateTime(1767271500), Form1.last_sync_cus)
+                       Assert.Equal(New Date(2026, 1, 1), Form1.last_sync_cus)
                        Assert.Equal(12, Form1.data_months)
                        Assert.Equal("Connected", f.lblConnectionStatus.Text)
                    End Sub)

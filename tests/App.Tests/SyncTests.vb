@@ -2,8 +2,7 @@
 ' against the portal and QuickBooks stand-ins.
 Public Class SyncTests
 
-    ' 2026-01-01 10:00 UTC: the portal's last syncs of accounts and customers, moved off midnight,
-    ' which Form1 cannot read back (CStr drops a midnight time and the parse falls back to 3 days ago).
+    ' 2026-01-01 10:00 UTC: the portal's last syncs of accounts and customers.
     Private Const SeededLastSync As Long = 1767261600
 
     Private Shared Function Account() As Global.Portal.PortalAccount
@@ -103,6 +102,19 @@ Public Class SyncTests
         Assert.Equal({"Abbott Gardens", "Cole Residence"}, firstRun)
         Assert.Equal({"cus"}, Account().Uploads.Select(Function(u) u.DataType))
         Assert.Empty(Sent("cus"))
+    End Sub
+
+    <Fact>
+    Public Sub CustomersOfAccount42520597TakeTheirCustomFieldsFromThePortal()
+        Begin()
+        Account().AccountId = "42520597"
+        Global.My.Settings.account_id = "42520597"
+        OnUiThread(Sub() Sync(StartForm1(), "Customers"))
+
+        Dim ext = Company().<CustomerRet>.Single(Function(r) r.<ListID>.Value = "80000011-1700000000").<DataExtRet>
+        Assert.Equal({"North"}, ext.Where(Function(x) x.<DataExtName>.Value = "Region").Select(Function(x) x.<DataExtValue>.Value))
+        ' The portal's empty "Route" is not written.
+        Assert.DoesNotContain(ext, Function(x) x.<DataExtName>.Value = "Route")
     End Sub
 
     <Fact>

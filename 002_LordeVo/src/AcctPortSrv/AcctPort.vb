@@ -10,21 +10,9 @@ Friend Module QBSession
     ''' </summary>
     Function Request(ByVal rq As String, ByRef LastError As String, Optional ByVal version As String = "") As XmlDocument
         If version = "" Then version = AcctPortSrv.Form1.QBXMLV
-        Dim qbXML As String = "<?xml version=""1.0"" encoding=""utf-8""?><?qbxml version=""" & version & """?>" &
-                              "<QBXML><QBXMLMsgsRq onError=""stopOnError"">" & rq & "</QBXMLMsgsRq></QBXML>"
-        Dim rp As Object
-        Dim ticket As String
         Dim doc As New XmlDocument
         Try
-            rp = CreateObject("QBXMLRP2.RequestProcessor")
-            rp.OpenConnection2("", "QuadeTo", 1)
-            ticket = rp.BeginSession("", 2)
-            Try
-                doc.LoadXml(rp.ProcessRequest(ticket, qbXML))
-            Finally
-                rp.EndSession(ticket)
-                rp.CloseConnection()
-            End Try
+            doc.LoadXml(Session(rq, "stopOnError", version))
         Catch ex As Exception
             LastError = ex.Message
             Return Nothing
@@ -36,6 +24,26 @@ Friend Module QBSession
             Return Nothing
         End If
         Return doc
+    End Function
+
+    ''' <summary>
+    ''' Opens a QuickBooks session, runs the requests (the inside of QBXMLMsgsRq) in it and returns
+    ''' the answer. Throws when QuickBooks does not answer.
+    ''' </summary>
+    Function Session(ByVal rq As String, ByVal onError As String, ByVal version As String, Optional ByVal appName As String = "QuadeTo") As String
+        Dim rp As Object = CreateObject("QBXMLRP2.RequestProcessor")
+        rp.OpenConnection2("", appName, 1)
+        Try
+            Dim ticket As String = rp.BeginSession("", 2)
+            Try
+                Return rp.ProcessRequest(ticket, "<?xml version=""1.0"" encoding=""utf-8""?><?qbxml version=""" & version & """?>" &
+                                                 "<QBXML><QBXMLMsgsRq onError=""" & onError & """>" & rq & "</QBXMLMsgsRq></QBXML>")
+            Finally
+                rp.EndSession(ticket)
+            End Try
+        Finally
+            rp.CloseConnection()
+        End Try
     End Function
 
     Function Esc(ByVal value As String) As String

@@ -126,6 +126,7 @@ Partial Public Class Form1
         If mysets.account_id = "" Then mysets.account_id = "9999999"
         pass.Text = mysets.pass
         txtAccountID.Text = mysets.account_id
+        account_id = mysets.account_id
         sync_key.Text = mysets.sync_key
         chk_account_name = mysets.chk_account_name
         chk_account_id = mysets.chk_account_id

@@ -188,10 +188,8 @@ Partial Public Class Form1
                 If strSetting = "last_full_build" Then
                     SplashScreen1.SetLabel1("Getting Last Full Build Date", 1)
                     Try
-                        ' The converted value must match the invariant pattern "M/d/yyyy h:mm:ss
-                        ' tt". Single-digit month, day and hour are allowed, and the AM/PM marker
-                        ' is required.
-                        last_full_build = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        ' The portal sends UTC unix seconds; they are kept as local time.
+                        last_full_build = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         ' If the date cannot be read, the next sync reaches back three days from
                         ' now.
@@ -204,7 +202,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_act" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Accounts", 1)
                     Try
-                        last_sync_act = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_act = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_act = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -212,7 +210,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_cus" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Customers", 1)
                     Try
-                        last_sync_cus = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_cus = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_cus = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -220,7 +218,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_emp" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Employees", 1)
                     Try
-                        last_sync_emp = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_emp = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_emp = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -228,7 +226,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_ven" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Vendors", 5)
                     Try
-                        last_sync_ven = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_ven = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_ven = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -236,7 +234,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_itm" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Items", 5)
                     Try
-                        last_sync_itm = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_itm = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_itm = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -244,7 +242,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_cls" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Classes", 5)
                     Try
-                        last_sync_cls = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_cls = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_cls = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -252,7 +250,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_pmd" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Payment Methods", 5)
                     Try
-                        last_sync_pmd = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_pmd = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_pmd = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -260,7 +258,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_trm" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Terms", 5)
                     Try
-                        last_sync_trm = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_trm = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_trm = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -268,7 +266,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_inv" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Invoices", 5)
                     Try
-                        last_sync_inv = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_inv = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_inv = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -276,7 +274,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_sal" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Sales Receipts", 5)
                     Try
-                        last_sync_sal = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_sal = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_sal = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -284,7 +282,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_pay" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Payments", 5)
                     Try
-                        last_sync_pay = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_pay = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_pay = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -292,7 +290,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_crd" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Credits", 5)
                     Try
-                        last_sync_crd = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_crd = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_crd = DateAdd(DateInterval.Day, -3, Now)
                     End Try
@@ -300,7 +298,7 @@ Partial Public Class Form1
                 ElseIf strSetting = "last_sync_tax" Then
                     SplashScreen1.SetLabel1("Getting Last Sync: Tax Codes", 5)
                     Try
-                        last_sync_tax = Date.ParseExact(UnixToDateTime(r("settingDate")), "M/d/yyyy h:mm:ss tt", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                        last_sync_tax = UnixToDateTime(r("settingDate"))
                     Catch ex As Exception
                         last_sync_tax = DateAdd(DateInterval.Day, -3, Now)
                     End Try

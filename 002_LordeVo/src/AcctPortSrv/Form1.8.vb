@@ -284,26 +284,13 @@ Partial Public Class Form1
     ''' does not answer.
     ''' </summary>
     Private Function QB_Request(ByVal sRq As String) As String
-        Dim rp As Object = Nothing
-        Dim ticket As String = ""
-        Dim sResp As String = ""
         Try
-            rp = CreateObject("QBXMLRP2.RequestProcessor")
             ' the application name is the one QBCS carries
-            rp.OpenConnection2("", Split(QBCS, "'")(1), 1)
-            ticket = rp.BeginSession("", 2)
-            sResp = rp.ProcessRequest(ticket, "<?xml version=""1.0"" encoding=""utf-8""?><?qbxml version=""" & QBXMLV & """?>" &
-                                              "<QBXML><QBXMLMsgsRq onError=""continueOnError"">" & sRq & "</QBXMLMsgsRq></QBXML>")
+            Return AcctPort.QBSession.Session(sRq, "continueOnError", QBXMLV, Split(QBCS, "'")(1))
         Catch ex As Exception
             WriteLog("QuickBooks Error: " & ex.Message)
-            sResp = ""
+            Return ""
         End Try
-        Try
-            If ticket <> "" Then rp.EndSession(ticket)
-            If rp IsNot Nothing Then rp.CloseConnection()
-        Catch
-        End Try
-        Return sResp
     End Function
 
 End Class
