@@ -1,8 +1,8 @@
 #!/bin/bash
 # Starts the Windows Forms sync program here with its stand-ins: builds, makes the loopback HTTPS
-# certificate, starts the portal stand-in, seeds Mono's registry with the Windows keys Form1_Load
-# reads, puts explorer.exe / msiexec stand-ins on PATH, points the program's `server` setting at
-# the portal, gives the QuickBooks stand-in a working copy of its company file, then runs App.exe
+# certificate, starts the portal stand-in (and on port+1 the update host), seeds Mono's registry
+# with the Windows keys Form1_Load reads, puts explorer.exe / msiexec stand-ins on PATH, points
+# the program's `server` setting at the portal, gives the QuickBooks stand-in a working copy of its company file, then runs App.exe
 # on the display (Xvfb when there is none). The portal stops when the program ends.
 # Usage: stubs/start.sh [port]   (env: PORTAL_DATA, QB_COMPANY_FILE, MONO_REGISTRY_PATH, DISPLAY)
 set -e
@@ -19,14 +19,14 @@ dotnet build "$root/002_LordeVo/src/App.vbproj" -nologo -v q || echo "start.sh: 
 ca=$(bash "$root/stubs/Portal/make-cert.sh" "$port")
 pid=$(cat "$work/portal.pid" 2>/dev/null || true)
 if [ -n "$pid" ] && grep -q Portal.exe "/proc/$pid/cmdline" 2>/dev/null; then kill "$pid"; sleep 1; fi
-mono "$root/stubs/Portal/bin/Debug/net48/Portal.exe" "$port" "${PORTAL_DATA:-$root/stubs/Portal/portal.xml}" >"$work/portal.log" 2>&1 &
+mono "$root/stubs/Portal/bin/Debug/net48/Portal.exe" "$port" "${PORTAL_DATA:-$root/stubs/Portal/portal.xml}" "$((port + 1))" >"$work/portal.log" 2>&1 &
 echo $! >"$work/portal.pid"
 trap 'kill $(cat "$work/portal.pid") 2>/dev/null; rm -f "$work/portal.pid"' EXIT
 for i in $(seq 30); do
   curl -s -o /dev/null --cacert "$ca" -d synckey= "https://localhost:$port/ws2/synch/authCheck.html" && break
   sleep 1
 done
-echo "portal stand-in: https://localhost:$port/ (CA $ca, log $work/portal.log)"
+echo "portal stand-in: https://localhost:$port/, update host through http_proxy http://localhost:$((port + 1))/ (CA $ca, log $work/portal.log)"
 
 # 4. QuickBooks stand-in company file (a working copy; adds and mods are written to it)
 export QB_COMPANY_FILE=${QB_COMPANY_FILE:-$work/company.xml}
@@ -79,6 +79,8 @@ fi
 
 # 8. the program
 export LANG=en_US.UTF-8 MONO_IOMAP=all
+# the update dialog's download goes through the portal stand-in's update host; the portal itself is reached directly
+export http_proxy=http://localhost:$((port + 1))/ no_proxy=localhost
 [ -n "$app" ] || { echo "start.sh: no 002_LordeVo/src/bin/*/net48/App.exe" >&2; exit 1; }
 cd "$(dirname "$app")"
 if [ -n "$DISPLAY" ]; then mono "$app"; else xvfb-run -a mono "$app"; fi

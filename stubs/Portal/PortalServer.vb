@@ -3,6 +3,7 @@
 ' format the program reads (ADO XML recordsets, JSON, text), with its state seeded from a data
 ' file and kept in memory. Tests start it in-process (Start/Stop) and read or set its state; the
 ' account_status subscription gate answers "0|<notice>" unless a test sets PortalAccount.Active.
+' It also stands in for the update host the update dialog downloads the installer from.
 Imports System.Collections.Specialized
 Imports System.IO
 Imports System.Net
@@ -25,11 +26,13 @@ Public Class PortalServer
         Return ca
     End Function
 
-    Public Sub Start(ByVal port As Integer, ByVal dataFile As String)
+    ''' <summary>updatePort, when given, also serves GET /downloads/&lt;installer&gt; on plain HTTP for any host name (the update host, reached through http_proxy).</summary>
+    Public Sub Start(ByVal port As Integer, ByVal dataFile As String, Optional ByVal updatePort As Integer = 0)
         Load(dataFile)
         EnsureCertificate(port)
         m_listener = New HttpListener
         m_listener.Prefixes.Add("https://localhost:" & port & "/")
+        If updatePort > 0 Then m_listener.Prefixes.Add("http://*:" & updatePort & "/")
         m_listener.Start()
         Dim t As New Thread(AddressOf Listen) With {.IsBackground = True}
         t.Start()
@@ -73,6 +76,16 @@ Public Class PortalServer
 
     Private Sub Serve(ByVal ctx As HttpListenerContext)
         Try
+            If ctx.Request.HttpMethod = "GET" AndAlso ctx.Request.Url.AbsolutePath = "/downloads/" & Service.InstallerFile Then
+                ' The update host: a small file under the data's installer name.
+                Console.WriteLine(ctx.Request.RawUrl & " -> installer")
+                Dim file = Encoding.UTF8.GetBytes(String.Concat(Enumerable.Repeat("Installer stand-in: " & Service.InstallerFile & vbLf, 8192)))
+                ctx.Response.ContentType = "application/octet-stream"
+                ctx.Response.ContentLength64 = file.Length
+                ctx.Response.OutputStream.Write(file, 0, file.Length)
+                ctx.Response.Close()
+                Exit Sub
+            End If
             Dim body = New StreamReader(ctx.Request.InputStream, Encoding.UTF8).ReadToEnd
             Dim reply As String
             SyncLock Me

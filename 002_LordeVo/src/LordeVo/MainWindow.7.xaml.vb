@@ -216,7 +216,10 @@ Partial Public Class MainWindow
         If qbConnCheckThread IsNot Nothing AndAlso qbConnCheckThread.IsAlive Then Exit Sub
         If allSyncThread IsNot Nothing AndAlso allSyncThread.IsAlive Then Exit Sub
         If singleSyncThread IsNot Nothing AndAlso singleSyncThread.IsAlive Then Exit Sub
-        qbConnCheckThread = New Thread(Sub() checkQBConnection.CheckQuickBooksConnection(True)) With {.IsBackground = True}
+        ' A check-in stops the ping timer when QuickBooks is closed; it runs again once QuickBooks answers.
+        qbConnCheckThread = New Thread(Sub()
+                                           If checkQBConnection.CheckQuickBooksConnection(True) AndAlso syncMain.Authenticated AndAlso Not pingTimer.IsEnabled Then setPingTimer(True)
+                                       End Sub) With {.IsBackground = True}
         qbConnCheckThread.Start()
     End Sub
 

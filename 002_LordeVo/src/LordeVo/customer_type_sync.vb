@@ -91,8 +91,8 @@ Module customer_type_sync
 
                 ' On a QB error this path exits before any upload, so the stored sync time is left
                 ' unchanged.
-                mainWin.setVisBtn(mainWin.btnActSetLastSync, Visibility.Visible)
-                mainWin.setVisPrg(mainWin.actPrg, Visibility.Hidden)
+                mainWin.setVisBtn(mainWin.btnCtpSetLastSync, Visibility.Visible)
+                mainWin.setVisPrg(mainWin.ctpPrg, Visibility.Hidden)
 
                 If singleSync Then
                     mainWin.enableSyncControls()

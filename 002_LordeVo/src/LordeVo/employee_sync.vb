@@ -95,8 +95,8 @@ Module employee_sync
             If (msgSetResponse.ResponseList.GetAt(0).StatusCode <> 0 And msgSetResponse.ResponseList.GetAt(0).StatusSeverity = "Error") Or msgSetResponse.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " + msgSetResponse.ResponseList.GetAt(0).StatusMessage, False)
 
-                mainWin.setVisBtn(mainWin.btnActSetLastSync, Visibility.Visible)
-                mainWin.setVisPrg(mainWin.actPrg, Visibility.Hidden)
+                mainWin.setVisBtn(mainWin.btnEmpSetLastSync, Visibility.Visible)
+                mainWin.setVisPrg(mainWin.empPrg, Visibility.Hidden)
 
                 If singleSync = True Then
                     mainWin.enableSyncControls()

@@ -108,8 +108,8 @@ Module ordes_order_sync
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" Or
             responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " & responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
-                mainWin.setVisBtn(mainWin.btnActSetLastSync, Visibility.Visible)
-                mainWin.setVisPrg(mainWin.actPrg, Visibility.Hidden)
+                mainWin.setVisBtn(mainWin.btnOrdSetLastSync, Visibility.Visible)
+                mainWin.setVisPrg(mainWin.ordPrg, Visibility.Hidden)
 
                 If singleSync Then
                     mainWin.enableSyncControls()

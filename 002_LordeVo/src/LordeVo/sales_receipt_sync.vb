@@ -101,8 +101,8 @@ Module sales_receipt_sync
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" Or
             responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " & responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
-                mainWin.setVisBtn(mainWin.btnActSetLastSync, Visibility.Visible)
-                mainWin.setVisPrg(mainWin.actPrg, Visibility.Hidden)
+                mainWin.setVisBtn(mainWin.btnSalSetLastSync, Visibility.Visible)
+                mainWin.setVisPrg(mainWin.salPrg, Visibility.Hidden)
 
                 If singleSync Then
                     mainWin.enableSyncControls()

@@ -120,8 +120,8 @@ Module tax_sync
             Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " + responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
                 'Restore the Set Last Sync button
-                mainWin.setVisBtn(mainWin.btnActSetLastSync, Visibility.Visible)
-                mainWin.setVisPrg(mainWin.actPrg, Visibility.Hidden)
+                mainWin.setVisBtn(mainWin.btnTaxSetLastSync, Visibility.Visible)
+                mainWin.setVisPrg(mainWin.taxPrg, Visibility.Hidden)
                 If singleSync = True Then mainWin.enableSyncControls()
                 If singleSync = True And blnAutoSyncEnabled = True Then mainWin.resetAutoSync()
                 Return

@@ -162,14 +162,14 @@ Module trans_check_sync
 
 			'write result to log
 			If httpResponse <> HttpStatusCode.NoContent Then
-				mainWin.setMDIconAttr(mainWin.invProcIcon, CType(1359, PackIconKind), Brushes.Blue, Visibility.Hidden)
-				mainWin.setTextBlockAttr(mainWin.invProcStatusText, Visibility.Visible, httpResponse.ToString, Brushes.Red)
+				mainWin.setMDIconAttr(mainWin.chkProcIcon, CType(1359, PackIconKind), Brushes.Blue, Visibility.Hidden)
+				mainWin.setTextBlockAttr(mainWin.chkProcStatusText, Visibility.Visible, httpResponse.ToString, Brushes.Red)
 				WriteLog("updateFeedback Error: " & httpResponse.ToString, False)
 				Exit Sub
 			End If
 		Catch ex As Exception
-			mainWin.setMDIconAttr(mainWin.invProcIcon, CType(1359, PackIconKind), Brushes.Blue, Visibility.Hidden)
-			mainWin.setTextBlockAttr(mainWin.invProcStatusText, Visibility.Visible, ex.Message, Brushes.Red)
+			mainWin.setMDIconAttr(mainWin.chkProcIcon, CType(1359, PackIconKind), Brushes.Blue, Visibility.Hidden)
+			mainWin.setTextBlockAttr(mainWin.chkProcStatusText, Visibility.Visible, ex.Message, Brushes.Red)
 			WriteLog("updateFeedback Error: " & ex.Message, False)
 			mainRequest = Nothing
 			Exit Sub
