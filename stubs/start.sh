@@ -58,7 +58,7 @@ if [ -n "$app" ]; then
   cfg=$dir/user.config
   # Written anew each time (Mono's own saves can leave the file unreadable): the non-empty values
   # saved before are kept, the server one is replaced.
-  kept=$([ -f "$cfg" ] && perl -0ne 'while (/(<setting name="(\w+)" serializeAs="String">\s*<value>([^<]+)<\/value>\s*<\/setting>)/g) { print "  $1\n" if $2 ne "server" && $3 =~ /\S/ }' "$cfg" || true)
+  kept=$([ -f "$cfg" ] && perl -0ne 'while (/(<setting name="(\w+)" serializeAs="String">\s*<value>([^<]+)<\/value>\s*<\/setting>)/g) { my ($s, $n, $v) = ($1, $2, $3); print "  $s\n" if $n ne "server" && $v =~ /\S/ }' "$cfg" || true)
   t='System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089'
   cat >"$cfg" <<EOF
 <?xml version="1.0" encoding="utf-8"?>
