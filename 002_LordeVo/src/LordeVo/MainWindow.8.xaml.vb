@@ -203,8 +203,7 @@ Partial Public Class MainWindow
         If Not Dispatcher.CheckAccess() Then
             Dispatcher.Invoke(resetAutoSyncHandler)
         Else
-            autoSyncTimer.IsEnabled = False
-            autoSyncCountdownTimer.IsEnabled = False
+            pauseAutoSyncTimers()
             If Not blnAutoSyncEnabled Then Exit Sub
             nextAutoSync = getNextAutoSync(Now)
             If nextAutoSync = DateTime.MinValue Then
@@ -291,8 +290,7 @@ Partial Public Class MainWindow
     ''' The scheduled full sync. One that cannot start now waits for the next scheduled time.
     ''' </summary>
     Private Sub autoSyncTimer_Tick(sender As Object, e As EventArgs) Handles autoSyncTimer.Tick
-        autoSyncTimer.IsEnabled = False
-        autoSyncCountdownTimer.IsEnabled = False
+        pauseAutoSyncTimers()
         If Not startFullSync() Then resetAutoSync()
     End Sub
 
