@@ -14,6 +14,8 @@ Imports Newtonsoft.Json
 Public Class PortalServer
     Public Service As New PortalService
     Public Accounts As New List(Of PortalAccount)
+    ''' <summary>Answers a test sets for a path in place of the service's own (an error page, say); Load empties it.</summary>
+    Public Replies As New Dictionary(Of String, String)
     Private m_listener As HttpListener
 
     ''' <summary>Makes (once) the local CA and the localhost certificate for the port; returns the CA file.</summary>
@@ -45,6 +47,7 @@ Public Class PortalServer
 
     Public Sub Load(ByVal dataFile As String)
         Dim d = XDocument.Load(dataFile).Root
+        Replies.Clear()
         Dim s = d.<service>.First
         Service = New PortalService With {.Version = s.@version, .ReleaseDate = s.@release_date, .InstallerFile = s.@installer,
             .Notes = s.@notes, .Message = s.@message, .Active = s.@active = "1", .MinSyncVersion = s.@min_sync_version, .StableSyncVersion = s.@stable_sync_version}
@@ -89,7 +92,7 @@ Public Class PortalServer
             Dim body = New StreamReader(ctx.Request.InputStream, Encoding.UTF8).ReadToEnd
             Dim reply As String
             SyncLock Me
-                reply = Answer(ctx.Request.Url.AbsolutePath, Web.HttpUtility.ParseQueryString(body))
+                If Not Replies.TryGetValue(ctx.Request.Url.AbsolutePath, reply) Then reply = Answer(ctx.Request.Url.AbsolutePath, Web.HttpUtility.ParseQueryString(body))
             End SyncLock
             Console.WriteLine(ctx.Request.Url.AbsolutePath & " -> " & If(reply, "404").Split(ChrW(10))(0))
             If reply Is Nothing Then

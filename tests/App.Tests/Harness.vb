@@ -93,6 +93,8 @@ Public Module Harness
     Public Sub OnUiThread(ByVal body As Action)
         Dim err As ExceptionDispatchInfo = Nothing
         Dim t As New Thread(Sub()
+                                WindowsFormsSynchronizationContext.AutoInstall = False
+                                SynchronizationContext.SetSynchronizationContext(New UiThreadContext)
                                 Try
                                     body()
                                 Catch ex As Exception
@@ -114,6 +116,27 @@ Public Module Harness
         If Not t.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The program's window or dialog did not finish.")
         If err IsNot Nothing Then err.Throw()
     End Sub
+
+    ''' <summary>
+    ''' Posts to the test's UI thread, as the program's one UI thread has it. Mono's own context posts to
+    ''' the thread that first made it, an earlier test's, so WebClient's events would never arrive.
+    ''' </summary>
+    Private Class UiThreadContext
+        Inherits SynchronizationContext
+        Private ReadOnly m_control As New Control
+
+        Public Sub New()
+            m_control.CreateControl()
+        End Sub
+
+        Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
+            m_control.BeginInvoke(d, state)
+        End Sub
+
+        Public Overrides Sub Send(ByVal d As SendOrPostCallback, ByVal state As Object)
+            m_control.Invoke(d, state)
+        End Sub
+    End Class
 
     ''' <summary>
     ''' Shows the program's main form as My.Application does; its Load runs the start-up checks.
@@ -145,6 +168,22 @@ Public Module Harness
                                     tm.Stop()
                                     answer(d)
                                 End If
+                            End Sub
+        tm.Start()
+    End Sub
+
+    ''' <summary>Clicks the button of the next message box shown.</summary>
+    Public Sub AnswerMessageBox(ByVal button As String)
+        Dim tm As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tm.Tick, Sub()
+                                For Each d As Form In Application.OpenForms
+                                    Dim b As Button = d.Controls.OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = button)
+                                    If d.Visible AndAlso Not TypeOf d Is Form1 AndAlso b IsNot Nothing Then
+                                        tm.Stop()
+                                        b.PerformClick()
+                                        Exit For
+                                    End If
+                                Next
                             End Sub
         tm.Start()
     End Sub

@@ -15,6 +15,7 @@ Public Class MainWindowTests
         PortalAccount().Active = True
         OnUiThread(Sub()
                        Dim f As Form1 = StartedForm1()
+                       Dim acct As Object = PortalAccount()
                        Dim ping As MethodInfo = GetType(Form1).GetMethod("MotherShipPing", BindingFlags.NonPublic Or BindingFlags.Instance)
 
                        Portal.Service.Message = "Maintenance tonight at 10 PM"
@@ -24,10 +25,18 @@ Public Class MainWindowTests
                        Assert.Equal(GetType(Form1).Assembly.GetName().Version.ToString, PortalAccount().CheckinVersion)
 
                        ' The portal no longer knows the key: result_code 1.
-                       PortalAccount().SyncKey = "SK-REVOKED"
+                       acct.SyncKey = "SK-REVOKED"
                        ping.Invoke(f, Nothing)
                        Assert.Equal("Not Connected", f.lblConnectionStatus.Text)
                        Assert.Equal(Color.Red, f.lblConnectionStatus.ForeColor)
+
+                       ' An error page instead of JSON.
+                       acct.SyncKey = SyncKey
+                       ping.Invoke(f, Nothing)
+                       Assert.Equal("Connected", f.lblConnectionStatus.Text)
+                       Portal.Replies("/ws2/synch/syncCheckin.html") = "<html><body>502 Bad Gateway</body></html>"
+                       ping.Invoke(f, Nothing)
+                       Assert.Equal("Not Connected", f.lblConnectionStatus.Text)
                    End Sub)
     End Sub
 
@@ -53,6 +62,47 @@ Public Class MainWindowTests
                        Dim lines As String() = File.ReadAllLines(logFile)
                        Assert.Contains(lines, Function(l) l.EndsWith("]: First line from the test"))
                        Assert.Contains(lines, Function(l) l.EndsWith("]: Second line from the test"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TestKeyButtonReportsTheResult()
+        Reset()
+        PortalAccount().Active = True
+        OnUiThread(Sub()
+                       Dim f As Form1 = StartedForm1()
+                       f.tab1.SelectedTab = f.pgMain
+                       f.ListBox1.Items.Clear()
+                       AnswerMessageBox("OK")
+                       f.Button4.PerformClick()
+                       ' A second click while the first test still runs.
+                       f.Button4.PerformClick()
+                       Dim until As Date = Now.AddSeconds(20)
+                       Do
+                           Pump(100)
+                       Loop While f.bw1.IsBusy AndAlso Now < until
+                       Assert.False(f.bw1.IsBusy)
+                       Assert.Contains(f.ListBox1.Items.Cast(Of String), Function(l) l.EndsWith(" Authentication test successful"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateDownloadFailureIsShownAndASecondClickIsIgnored()
+        Reset()
+        Form1.InstallerFile = "SyncSetup.msi"
+        OnUiThread(Sub()
+                       Dim d As New frmUpdateAvailable
+                       d.Show()
+                       Dim click As MethodInfo = GetType(frmUpdateAvailable).GetMethod("Label1_Click", BindingFlags.NonPublic Or BindingFlags.Instance)
+                       ' The update host cannot be reached from here.
+                       click.Invoke(d, {d.Label1, EventArgs.Empty})
+                       click.Invoke(d, {d.Label1, EventArgs.Empty})
+                       Dim until As Date = Now.AddSeconds(30)
+                       Do
+                           Pump(100)
+                       Loop While d.Label2.Text = "" AndAlso Now < until
+                       Assert.StartsWith("Download failed", d.Label2.Text)
+                       Assert.False(d.Timer1.Enabled)
                    End Sub)
     End Sub
 

@@ -12,21 +12,33 @@ Public Class StartupTests
         Reset()
         PortalAccount().Active = True
         ' A watermark at midnight, as "Reinitialize All Data" and the reset dialog leave it.
-        PortalAccount().Settings("last_sync_cus") = Module1.DateTimeToUnixTime(New Date(2026, 1, 1))
-        OnUiThread(Sub()
-                       Dim f As Form1 = StartForm1()
-                       Assert.True(f.Visible)
-                       Assert.True(f.Authenticated)
-                       Assert.Equal("13.0", Form1.QBXMLV)
-                       Assert.Equal(1, f.tab1.SelectedIndex)
-                       ' A new install binds itself to the company file's "Accounts Payable".
-                       Assert.Equal("Accounts Payable", Form1.chk_account_name)
-                       Assert.Equal(CompanyListID("Accounts Payable"), Form1.chk_account_id)
-                       ' Last-sync dates and the heartbeat come from the portal.
-                       Assert.Equal(New Date(2026, 1, 1), Form1.last_sync_cus)
-                       Assert.Equal(12, Form1.data_months)
-                       Assert.Equal("Connected", f.lblConnectionStatus.Text)
-                   End Sub)
+        ' The program runs on a machine that keeps daylight saving time.
+        Dim tz As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", "America/New_York")
+        TimeZoneInfo.ClearCachedData()
+        Try
+            PortalAccount().Settings("last_sync_cus") = Module1.DateTimeToUnixTime(New Date(2026, 1, 1))
+            ' A summer watermark: 2026-07-01 14:00 UTC.
+            PortalAccount().Settings("last_sync_inv") = 1782914400
+            OnUiThread(Sub()
+                           Dim f As Form1 = StartForm1()
+                           Assert.True(f.Visible)
+                           Assert.True(f.Authenticated)
+                           Assert.Equal("13.0", Form1.QBXMLV)
+                           Assert.Equal(1, f.tab1.SelectedIndex)
+                           ' A new install binds itself to the company file's "Accounts Payable".
+                           Assert.Equal("Accounts Payable", Form1.chk_account_name)
+                           Assert.Equal(CompanyListID("Accounts Payable"), Form1.chk_account_id)
+                           ' Last-sync dates and the heartbeat come from the portal.
+                           Assert.Equal(New Date(2026, 1, 1), Form1.last_sync_cus)
+                           Assert.Equal(New Date(2026, 7, 1, 10, 0, 0), Form1.last_sync_inv)
+                           Assert.Equal(12, Form1.data_months)
+                           Assert.Equal("Connected", f.lblConnectionStatus.Text)
+                       End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", tz)
+            TimeZoneInfo.ClearCachedData()
+        End Try
     End Sub
 
     <Fact>
@@ -60,9 +72,12 @@ Public Class StartupTests
         Reset()
         PortalAccount().Active = True
         Global.My.Settings.sync_key = "SK-WRONG"
+        ' At start the sign-in service answers with an error page instead of JSON.
+        Portal.Replies("/ws2/synch/authCheck.html") = "<html><body>502 Bad Gateway</body></html>"
         Dim refused As String = Nothing
         OnUiThread(Sub()
                        WhenShown(Of frmAccountAuth)(Sub(d)
+                                                        Portal.Replies.Clear()
                                                         d.btnLogin.PerformClick()
                                                         refused = d.lblError.Text
                                                         d.txtSyncKey.Text = SyncKey
@@ -129,7 +144,8 @@ Public Class StartupTests
     Public Sub NewerServiceVersionShowsTheUpdateDialog()
         Reset()
         PortalAccount().Active = True
-        Portal.Service.Version = "9.9.9.9"
+        ' This build is 2.5.0.0: 2.10 is newer, though "2.10" sorts before "2.5" as text.
+        Portal.Service.Version = "2.10.0.0"
         Using p As Process = StartProgram()
             Try
                 Assert.True(WaitForWindow("Software Update Available", 40000))

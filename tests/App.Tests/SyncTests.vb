@@ -51,27 +51,22 @@ Public Class SyncTests
         WaitForSync(f)
     End Sub
 
-    ''' <summary>Clicks the button of the next message box shown on this thread.</summary>
-    Private Shared Sub AnswerMessageBox(ByVal button As String)
-        Dim tm As New Windows.Forms.Timer With {.Interval = 200}
-        AddHandler tm.Tick, Sub()
-                                For Each d As Form In Application.OpenForms
-                                    Dim b As Button = d.Controls.OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = button)
-                                    If d.Visible AndAlso Not TypeOf d Is Form1 AndAlso b IsNot Nothing Then
-                                        tm.Stop()
-                                        b.PerformClick()
-                                        Exit For
-                                    End If
-                                Next
-                            End Sub
-        tm.Start()
-    End Sub
-
     <Fact>
     Public Sub AllDataTypesSendsEveryTypeAndMovesEveryWatermark()
         Begin()
         Dim started As Long = Module1.DateTimeToUnixTime(Now) - 1
-        OnUiThread(Sub() Sync(StartForm1(), "All Data Types"))
+        OnUiThread(Sub()
+                       Dim f As Form1 = StartForm1()
+                       ' Form1_Load turns the check off; with it on, the sync thread may not touch a control.
+                       Control.CheckForIllegalCrossThreadCalls = True
+                       Try
+                           Sync(f, "All Data Types")
+                       Finally
+                           Control.CheckForIllegalCrossThreadCalls = False
+                       End Try
+                       Assert.True(f.btnQuit.Enabled)
+                       Assert.Equal(0, f.pbCUS.Value)
+                   End Sub)
 
         For Each dt In {"act", "cus", "emp", "ven", "itm", "cls", "pmd", "trm", "tax", "inv", "sal", "pay", "crd"}
             Assert.Contains(dt, Account().Uploads.Select(Function(u) u.DataType))
@@ -120,10 +115,18 @@ Public Class SyncTests
     <Fact>
     Public Sub InboundAddsLandInQuickBooksAndTheirFeedbackReachesThePortal()
         Begin()
-        OnUiThread(Sub() Sync(StartForm1(), "Invoices"))
+        Account().PendingAdds.Add(New Global.Portal.PendingAdd With {.DataType = "cus", .Id = "503", .AddAgg = "<CustomerAdd><Name>Brook &amp; Söhne</Name></CustomerAdd>"})
+        OnUiThread(Sub()
+                       Dim f As Form1 = StartForm1()
+                       Sync(f, "Invoices")
+                       Sync(f, "Customers")
+                   End Sub)
 
+        ' Names pass unchanged both ways, an ampersand and letters outside ASCII included.
+        Dim cus As XElement = Company().<CustomerRet>.Single(Function(r) r.<Name>.Value = "Brook & Söhne")
+        Assert.Equal({"503", cus.<ListID>.Value, cus.<EditSequence>.Value, "Brook & Söhne"}, Account().Feedback.Single(Function(r) r.Fields(0) = "503").Fields)
         Dim inv As XElement = Company().<InvoiceRet>.Single(Function(r) r.<RefNumber>.Value = "1004")
-        Dim row As Global.Portal.FeedbackRow = Account().Feedback.Single()
+        Dim row As Global.Portal.FeedbackRow = Account().Feedback.Single(Function(r) r.DataType = "inv")
         Assert.Equal("inv", row.DataType)
         Assert.Equal({"502", inv.<TxnID>.Value, inv.<EditSequence>.Value}, row.Fields)
         Assert.DoesNotContain(Account().PendingAdds, Function(a) a.DataType = "inv")
@@ -211,6 +214,21 @@ Public Class SyncTests
 
         Assert.Equal(d, Form1.last_sync_inv)
         Assert.Equal(Module1.DateTimeToUnixTime(d), Account().Settings("last_sync_inv"))
+        Assert.Equal(SeededLastSync, Account().Settings("last_sync_cus"))
+
+        ' The portal answers the setting with an error page: the reset still closes and moves the
+        ' program's own watermark.
+        Portal.Replies("/ws2/synch/setClientSetting.html") = "<html><body>502 Bad Gateway</body></html>"
+        OnUiThread(Sub()
+                       Dim f As Form1 = StartForm1()
+                       f.combo_sync_reset.SelectedItem = "Customers"
+                       WhenShown(Of frmSyncReset)(Sub(r)
+                                                      r.DateTimePicker1.Value = d
+                                                      r.btnOK.PerformClick()
+                                                  End Sub)
+                       f.btnSyncReset.PerformClick()
+                   End Sub)
+        Assert.Equal(d, Form1.last_sync_cus)
         Assert.Equal(SeededLastSync, Account().Settings("last_sync_cus"))
     End Sub
 

@@ -152,8 +152,8 @@ Partial Public Class Form1
                                  "&val=" & DateTimeToUnixTime(setting_date)
         sResp = Post2GALDETEC(sURL, sqlquery)
 
-        rtn = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Module1.jsonResult)(sResp)
         Try
+            rtn = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Module1.jsonResult)(sResp)
             ' Only a result_code of 0 counts as success. Any other code is logged with the
             ' server's error_message, and the function returns False.
             If rtn.result_code = 0 Then
@@ -195,9 +195,9 @@ Partial Public Class Form1
             postStream.Write(postByteArray, 0, postByteArray.Length)
             postStream.Close()
 
-            Dim response As System.Net.HttpWebResponse = req.GetResponse
-            Dim sr As New System.IO.StreamReader(response.GetResponseStream)
-            strReturn = sr.ReadToEnd
+            Using response As System.Net.HttpWebResponse = req.GetResponse, sr As New System.IO.StreamReader(response.GetResponseStream)
+                strReturn = sr.ReadToEnd
+            End Using
         Catch
             WriteLog(Err.Description)
         End Try
@@ -212,11 +212,10 @@ Partial Public Class Form1
 
         Dim client As System.Net.WebClient = New System.Net.WebClient
         client.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
-        Dim my_data() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(postdata)
         Dim resp As String = ""
         Try
-            Dim ret_data As Byte() = client.UploadData(sURL, "POST", my_data)
-            resp = System.Text.ASCIIEncoding.ASCII.GetString(ret_data)
+            Dim ret_data As Byte() = client.UploadData(sURL, "POST", postByteArray)
+            resp = Encoding.GetString(ret_data)
         Catch e As Exception
             WriteLog("Error: " & e.Message)
         End Try
@@ -558,17 +557,20 @@ Partial Public Class Form1
         Update_CreditMemos()
         Update_Checks()
         Sync_Bal_Update()
-        btnQuit.Enabled = True
-        ClearBars()
-        If chkEnableSync.Checked Then
-            ' Example: with syncevery = 4 and the run ending at 13:00, the next sync is shown as
-            ' 17:00 the same day.
-            Dim atime As DateTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
-            NextSyncTime = atime
-            lblNextTime.Text = NextSyncTime.ToShortDateString & " " & NextSyncTime.ToShortTimeString
-            lblNextSyncAt.Visible = True
-            lblNextTime.Visible = True
-        End If
+        ' This runs on sync_thread; the controls belong to the UI thread.
+        Me.Invoke(New MethodInvoker(Sub()
+                                        btnQuit.Enabled = True
+                                        ClearBars()
+                                        If chkEnableSync.Checked Then
+                                            ' Example: with syncevery = 4 and the run ending at 13:00, the next sync is shown as
+                                            ' 17:00 the same day.
+                                            Dim atime As DateTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
+                                            NextSyncTime = atime
+                                            lblNextTime.Text = NextSyncTime.ToShortDateString & " " & NextSyncTime.ToShortTimeString
+                                            lblNextSyncAt.Visible = True
+                                            lblNextTime.Visible = True
+                                        End If
+                                    End Sub))
     End Sub
     Private Sub SyncData()
         Dim QBConnected As Boolean = CheckQuickBooksConnection()

@@ -145,45 +145,45 @@ Partial Public Class Form1
             Case "cus"
                 ' The loop stops at UBound - 1, so the highest column is not posted and an array
                 ' with UBound 0 posts nothing. Each entry becomes "&post_N=field0 | field1 | ...",
-                ' e.g. "&post_0=a | b | c".
+                ' e.g. "&post_0=a | b | c", URL-encoded.
                 For i = 0 To UBound(arrCusUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrCusUPD(0, i) & " | " & arrCusUPD(1, i) & " | " & arrCusUPD(2, i) & " | " & arrCusUPD(3, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrCusUPD(0, i) & " | " & arrCusUPD(1, i) & " | " & arrCusUPD(2, i) & " | " & arrCusUPD(3, i))
                 Next
             Case "prj"
                 For i = 0 To UBound(arrPrjUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrPrjUPD(0, i) & " | " & arrPrjUPD(1, i) & " | " & arrPrjUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrPrjUPD(0, i) & " | " & arrPrjUPD(1, i) & " | " & arrPrjUPD(2, i))
                 Next
             Case "itm"
                 For i = 0 To UBound(arrItmUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrItmUPD(0, i) & " | " & arrItmUPD(1, i) & " | " & arrItmUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrItmUPD(0, i) & " | " & arrItmUPD(1, i) & " | " & arrItmUPD(2, i))
                 Next
             Case "emp"
                 For i = 0 To UBound(arrEmpUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrEmpUPD(0, i) & " | " & arrEmpUPD(1, i) & " | " & arrEmpUPD(2, i) & " | " & arrEmpUPD(3, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrEmpUPD(0, i) & " | " & arrEmpUPD(1, i) & " | " & arrEmpUPD(2, i) & " | " & arrEmpUPD(3, i))
                 Next
             Case "ven"
                 For i = 0 To UBound(arrVenUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrVenUPD(0, i) & " | " & arrVenUPD(1, i) & " | " & arrVenUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrVenUPD(0, i) & " | " & arrVenUPD(1, i) & " | " & arrVenUPD(2, i))
                 Next
             Case "tim"
                 For i = 0 To UBound(arrTimUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrTimUPD(0, i) & " | " & arrTimUPD(1, i) & " | " & arrTimUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrTimUPD(0, i) & " | " & arrTimUPD(1, i) & " | " & arrTimUPD(2, i))
                 Next
             Case "inv"
                 For i = 0 To UBound(arrInvUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrInvUPD(0, i) & " | " & arrInvUPD(1, i) & " | " & arrInvUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrInvUPD(0, i) & " | " & arrInvUPD(1, i) & " | " & arrInvUPD(2, i))
                 Next
             Case "pay"
                 For i = 0 To UBound(arrPayUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrPayUPD(0, i) & " | " & arrPayUPD(1, i) & " | " & arrPayUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrPayUPD(0, i) & " | " & arrPayUPD(1, i) & " | " & arrPayUPD(2, i))
                 Next
             Case "crd"
                 For i = 0 To UBound(arrCrdUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrCrdUPD(0, i) & " | " & arrCrdUPD(1, i) & " | " & arrCrdUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrCrdUPD(0, i) & " | " & arrCrdUPD(1, i) & " | " & arrCrdUPD(2, i))
                 Next
             Case "chk"
                 For i = 0 To UBound(arrChkUPD, 2) - 1
-                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & arrChkUPD(0, i) & " | " & arrChkUPD(1, i) & " | " & arrChkUPD(2, i)
+                    post_string = post_string & "&" & "post_" & CStr(i) & "=" & System.Net.WebUtility.UrlEncode(arrChkUPD(0, i) & " | " & arrChkUPD(1, i) & " | " & arrChkUPD(2, i))
                 Next
         End Select
 
@@ -219,14 +219,13 @@ Partial Public Class Form1
         If syncKey <> "" Then '1. Use sync key
             post_vars = "synckey=" & syncKey
         Else '2. Use accountID and password
-            post_vars = "synckey=" & "&" & "accountID=" & txtAccountID.Text & "&" & "pass=" & pass.Text
+            post_vars = "synckey=" & "&" & "accountID=" & System.Net.WebUtility.UrlEncode(txtAccountID.Text) & "&" & "pass=" & System.Net.WebUtility.UrlEncode(pass.Text)
         End If
 
         result_string = Post2GALDETEC(post_URL, post_vars)
 
-        AuthReply = JsonConvert.DeserializeObject(Of jsonResult)(result_string)
-
         Try
+            AuthReply = JsonConvert.DeserializeObject(Of jsonResult)(result_string)
             ' Result codes other than 0 and 1 fall through to Return False without setting
             ' blnTestLogin or auth_message.
             Select Case AuthReply.result_code

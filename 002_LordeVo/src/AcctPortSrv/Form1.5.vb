@@ -94,8 +94,10 @@ Partial Public Class Form1
         End Try
 
         ' setting_version must already be filled by Get_Service_Settings, so this check has to run
-        ' after it.
-        If Application.ProductVersion < setting_version Then
+        ' after it. The versions are compared part by part (2.10 is newer than 2.9); a service that
+        ' gave no version asks for no update.
+        Dim required_version As Version = Nothing
+        If Version.TryParse(setting_version, required_version) AndAlso New Version(Application.ProductVersion) < required_version Then
             msgNewVersion = "Version " & setting_version & " (released " & setting_version_date & ") of the QuadeTo.com sync software is now available.  This upgrade is required. Please apply the update in order to continue."
             ' The upgrade is required, so the app quits once the update dialog closes.
             frmUpdateAvailable.ShowDialog()
@@ -172,6 +174,7 @@ Partial Public Class Form1
                 ' columns.
                 dataSet = Newtonsoft.Json.JsonConvert.DeserializeObject(Of DataSet)(strResponse)
                 dataTable = dataSet.Tables("data")
+                If dataTable Is Nothing Then Throw New FormatException("The reply has no data table.")
             Catch ex As Exception
                 WriteLog("Error parsing client sync settings: " & ex.Message)
                 ' On a parse error every last_sync date keeps its previous value. On a first run

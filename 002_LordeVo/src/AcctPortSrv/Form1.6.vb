@@ -54,6 +54,13 @@ Partial Public Class Form1
         ' bw1_DoWork uses this delegate to change the picture from its worker thread.
         ChangePictureVisibility = New PictureVisibilityDelegate(AddressOf Me.ChangeVisibility)
 
+        'need to migrate settings when upgrading with clickonce.  
+        If My.Settings.CallUpgrade Then
+            My.Settings.Upgrade()
+            My.Settings.CallUpgrade = False
+            My.Settings.Save()
+        End If
+
         ' A stored server is read back the way txtServer_TextChanged writes it, setting web_server.
         If My.Settings.server <> "" Then txtServer.Text = My.Settings.server
 
@@ -124,12 +131,6 @@ Partial Public Class Form1
                 Exit For
             End If
         Next
-        'need to migrate settings when upgrading with clickonce.  
-        If My.Settings.CallUpgrade Then
-            My.Settings.Upgrade()
-            My.Settings.CallUpgrade = False
-            My.Settings.Save()
-        End If
 
         reg_nt = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion", False)
         reg_win = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion", False)
@@ -145,6 +146,8 @@ Partial Public Class Form1
             reg_win_path = reg_win.GetValue("CommonFilesDir")
             reg_app_path = reg_win_path & "\QuadeTo.com Server"
         End If
+        reg_nt.Close()
+        reg_win.Close()
 
         'new path for client location
         appDataPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData) & "\QuadeTo Sync"
@@ -158,7 +161,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
-        If Check_Params = True Then
+        If Check_Params = True And Not bw1.IsBusy Then
             'must run async so connectivity can be updated in GUI
             bw1.RunWorkerAsync()
         End If
@@ -605,14 +608,12 @@ Partial Public Class Form1
     ''' </summary>
     Public Shared Function ChangeOpacity(ByVal img As System.Drawing.Image, ByVal width As Integer, ByVal height As Integer, ByVal opacityvalue As Single) As Bitmap
         Dim bmp As New Bitmap(width, height) ' Determining Height and Width of the Image
-        Dim graphics__1 As Graphics = Graphics.FromImage(bmp)
-        Dim colormatrix As New ColorMatrix()
-        colormatrix.Matrix33 = opacityvalue
-        Dim imgAttribute As New ImageAttributes()
-        imgAttribute.SetColorMatrix(colormatrix, ColorMatrixFlag.[Default], ColorAdjustType.Bitmap)
-        graphics__1.DrawImage(img, New Rectangle(0, 0, bmp.Width, bmp.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, imgAttribute)
-
-        graphics__1.Dispose()
+        Using graphics__1 As Graphics = Graphics.FromImage(bmp), imgAttribute As New ImageAttributes()
+            Dim colormatrix As New ColorMatrix()
+            colormatrix.Matrix33 = opacityvalue
+            imgAttribute.SetColorMatrix(colormatrix, ColorMatrixFlag.[Default], ColorAdjustType.Bitmap)
+            graphics__1.DrawImage(img, New Rectangle(0, 0, bmp.Width, bmp.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, imgAttribute)
+        End Using
         Return bmp
     End Function
 
@@ -648,9 +649,9 @@ Partial Public Class Form1
             fUrl = web_server & "/ws2/synch/syncCheckin.html"
             postdata = "synckey=" & sync_key.Text & "&version=" & Application.ProductVersion
             ServerResponse = Post2GALDETEC(fUrl, postdata)
-            jr = JsonConvert.DeserializeObject(Of jsonResult)(ServerResponse)
 
             Try
+                jr = JsonConvert.DeserializeObject(Of jsonResult)(ServerResponse)
                 pingResult.Text = ServerResponse
                 ' A result_code other than 0 or 1 leaves the connection label unchanged. Only code
                 ' 0 refreshes the version and service-message fields.

@@ -69,9 +69,9 @@ Module Module1
     End Class
 
     Public Function UnixToDateTime(ByVal strUnixTime As Double) As DateTime
-        Dim objDateTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, 0)
-        objDateTime = objDateTime.ToLocalTime()
+        Dim objDateTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, 0, DateTimeKind.Utc)
         objDateTime = objDateTime.AddSeconds(strUnixTime)
+        objDateTime = objDateTime.ToLocalTime()
         Return objDateTime
     End Function
 

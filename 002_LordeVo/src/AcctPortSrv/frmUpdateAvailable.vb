@@ -11,6 +11,8 @@ Public Class frmUpdateAvailable
 
 
     Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label1.Click
+        ' A click while the download runs leaves it running.
+        If WC.IsBusy Then Exit Sub
         If Not IO.Directory.Exists(dloadfolder) Then
             IO.Directory.CreateDirectory(dloadfolder)
         End If
@@ -28,7 +30,13 @@ Public Class frmUpdateAvailable
     Private Sub WC_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles WC.DownloadProgressChanged
         Label2.Text = FormatNumber(e.BytesReceived / 1024 / 1024, 1) + " MB of " + FormatNumber(e.TotalBytesToReceive / 1024 / 1024, 1) & " MB downloaded"
         ProgressBar1.Value = e.ProgressPercentage
-        If e.ProgressPercentage >= 100 Then
+    End Sub
+
+    Private Sub WC_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles WC.DownloadFileCompleted
+        ' The installer starts only once the whole file is written and closed.
+        If e.Error IsNot Nothing Then
+            Label2.Text = "Download failed: " & e.Error.Message
+        ElseIf Not e.Cancelled Then
             Timer1.Enabled = True
         End If
     End Sub
@@ -37,12 +45,16 @@ Public Class frmUpdateAvailable
         WC.CancelAsync()
 
         If IO.File.Exists(dloadPath) Then
+            ' The cancelled download may hold the file a moment; one that stays locked is left.
+            Dim tries As Integer = 0
             While True
                 Try
                     IO.File.Delete(dloadPath)
                     Exit While
                 Catch
-
+                    tries += 1
+                    If tries >= 50 Then Exit While
+                    Threading.Thread.Sleep(100)
                 End Try
 
             End While
