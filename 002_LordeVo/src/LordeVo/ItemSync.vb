@@ -34,9 +34,9 @@ Public NotInheritable Class ItemSync
                 lastSync = minDate
             End If
         Else
-            ' A missing entry is seeded with minDate for later runs. lastSync itself is not
-            ' assigned on this path.
+            ' A missing entry is seeded with minDate for later runs, and lastSync starts there too.
             syncMain.last_sync.Add(lastSyncElement, curDate)
+            lastSync = curDate
         End If
         ' The time is captured before any query runs. Items changed while this run is in progress
         ' therefore fall inside the next window.
@@ -126,7 +126,10 @@ Public NotInheritable Class ItemSync
                 End If
             Catch ex As Exception
                 syncMain.WriteLog("Error: " & ex.Message, False)
+                syncMain.mainWin.setVisBtn(syncMain.mainWin.btnItmSetLastSync, Visibility.Visible)
                 syncMain.mainWin.setVisPrg(syncMain.mainWin.itmPrg, Visibility.Hidden)
+                If syncMain.singleSync = True Then syncMain.mainWin.enableSyncControls()
+                If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
                 Return
             End Try
             If intRecCountDeletes > 0 Then
@@ -234,7 +237,10 @@ Public NotInheritable Class ItemSync
             syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch ex As Exception
             syncMain.WriteLog("Error: " & ex.Message, False)
+            syncMain.mainWin.setVisBtn(syncMain.mainWin.btnItmSetLastSync, Visibility.Visible)
             syncMain.mainWin.setVisPrg(syncMain.mainWin.itmPrg, Visibility.Hidden)
+            If syncMain.singleSync = True Then syncMain.mainWin.enableSyncControls()
+            If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
             blnMore = False
             Return
         End Try
@@ -242,7 +248,6 @@ Public NotInheritable Class ItemSync
         ' the latest iterator ID.
         While blnMore
             With itemQuery
-                .OwnerIDList.Add("0")
                 .iteratorID.SetValue(prevJSON)
                 .iterator.SetValue(QBFC14Lib.ENiterator.itContinue)
             End With
@@ -267,6 +272,7 @@ Public NotInheritable Class ItemSync
                 End With
                 xmlString = RespSet.ToXMLString()
                 Dim items As QBFC14Lib.IORItemRetList = Response.Detail
+                intRecCountBatch = 0
                 Try
                     intRecCountBatch = items.Count
                 Catch ex As Exception
@@ -288,7 +294,10 @@ Public NotInheritable Class ItemSync
                 syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, "", Brushes.Black)
             Catch ex As Exception
                 syncMain.WriteLog("Error: " & ex.Message, False)
+                syncMain.mainWin.setVisBtn(syncMain.mainWin.btnItmSetLastSync, Visibility.Visible)
                 syncMain.mainWin.setVisPrg(syncMain.mainWin.itmPrg, Visibility.Hidden)
+                If syncMain.singleSync = True Then syncMain.mainWin.enableSyncControls()
+                If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
                 blnMore = False
                 Return
             End Try
@@ -303,7 +312,7 @@ Public NotInheritable Class ItemSync
             syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, strUploadProcessTitle, Brushes.Gray)
             Dim strAPI_PostData As String = JSONData
             Dim strAPI_Url As String = syncMain.syncAPIEndpoint & "qbItems/" & "batch?jobId=" & syncMain.syncJob.jobId & "&lastSync=" & intCurUnixTime & "&isSingle=" & syncMain.singleSync
-            Dim postItems = syncMain.uploadDataFromLocalQueue(syncMain.syncJob.jobId, strAPI_Url, elementName, intRecCountBatch & " " & syncMain.dataElements(elementName).descriptionPlural)
+            Dim postItems = syncMain.uploadDataFromLocalQueue(syncMain.syncJob.jobId, strAPI_Url, elementName, (intRecCount - intRecCountDeletes) & " " & syncMain.dataElements(elementName).descriptionPlural)
             If postItems.success = False Then
                 syncMain.mainWin.setMDIconAttr(syncMain.mainWin.itmProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
                 syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, postItems.httpStatusResult, Brushes.Red)

@@ -27,6 +27,10 @@ Public Class LogWriter
             FileClose(2)
         Catch ex As Exception
             'If this fails, there's not much we can do further to log errors
+            Try
+                FileClose(2)
+            Catch
+            End Try
         End Try
     End Sub
 

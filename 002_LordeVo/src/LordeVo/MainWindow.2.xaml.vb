@@ -265,7 +265,7 @@ Partial Public Class MainWindow
                     requestStream.Flush()
                     requestStream.Close()
                 End Using
-                Dim WebResponse As Net.HttpWebResponse
+                Dim WebResponse As Net.HttpWebResponse = Nothing
 
 
                 Try
@@ -276,7 +276,8 @@ Partial Public Class MainWindow
                     ' exception's response. With no response at all (timeout or name lookup
                     ' failure), reading StatusCode throws, and the outer handler reports the
                     ' failure instead.
-                    StatusResult = CType(ex.Response, Net.HttpWebResponse).StatusCode
+                    WebResponse = CType(ex.Response, Net.HttpWebResponse)
+                    StatusResult = WebResponse.StatusCode
                 End Try
                 ' Success here is only provisional until the status check below.
                 reqResult.success = True
@@ -285,7 +286,7 @@ Partial Public Class MainWindow
 
                 Try
                     ' Any exception here is ignored, so the status already read stands.
-                    request.GetResponse().Close()
+                    WebResponse.Close()
                     request = Nothing
 
                 Catch ex As Exception
@@ -387,10 +388,9 @@ Partial Public Class MainWindow
                 .Timeout = 10000
             End With
             Try
-                Dim responseStream As IO.StreamReader = New IO.StreamReader(request.GetResponse().GetResponseStream())
-                strJSONResult = responseStream.ReadToEnd()
-                responseStream.Close()
-                request.GetResponse().Close()
+                Using resp As Net.WebResponse = request.GetResponse(), responseStream As New IO.StreamReader(resp.GetResponseStream())
+                    strJSONResult = responseStream.ReadToEnd()
+                End Using
                 request = Nothing
             Catch ex As Exception
                 request = Nothing

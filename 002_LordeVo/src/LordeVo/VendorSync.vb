@@ -53,8 +53,10 @@ Public NotInheritable Class VendorSync
                 qbfc_query_start = def_start_date
             End If
         Else
-            ' On the first run for this element, the 1980 default is recorded as its last sync.
+            ' On the first run for this element, the 1980 default is recorded as its last sync
+            ' and used as the window start.
             syncMain.last_sync.Add(qbDataKey, default_start_UTC)
+            qbfc_query_start = default_start_UTC
         End If
         ' Taken before the query runs. Anything modified during the query then falls inside the
         ' next window and is not lost.
@@ -97,6 +99,8 @@ Public NotInheritable Class VendorSync
                 'process error
                 syncMain.WriteLog("Error: " & msgSetResp.ResponseList.GetAt(0).StatusMessage, False)
                 syncMain.mainWin.setVisPrg(syncMain.mainWin.venPrg, Visibility.Hidden)
+                If syncMain.singleSync = True Then syncMain.mainWin.enableSyncControls()
+                If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
                 Exit Sub
             End If
 
@@ -148,6 +152,8 @@ Public NotInheritable Class VendorSync
         Catch ex As Exception
             syncMain.WriteLog("Error: " & ex.Message, False)
             syncMain.mainWin.setVisPrg(syncMain.mainWin.venPrg, Visibility.Hidden)
+            If syncMain.singleSync = True Then syncMain.mainWin.enableSyncControls()
+            If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
             Exit Sub
         End Try
 
@@ -255,11 +261,9 @@ Public NotInheritable Class VendorSync
             .Timeout = 10000
         End With
         Try
-            Dim get_sr As StreamReader
-            get_sr = New StreamReader(apiRequest.GetResponse.GetResponseStream())
-            get_webResult = get_sr.ReadToEnd()
-            get_sr.Close()
-            apiRequest.GetResponse.Close()
+            Using get_resp As WebResponse = apiRequest.GetResponse(), get_sr As New StreamReader(get_resp.GetResponseStream())
+                get_webResult = get_sr.ReadToEnd()
+            End Using
             apiRequest = Nothing
         Catch ex As Exception
             'api not responding
@@ -484,12 +488,15 @@ Public NotInheritable Class VendorSync
 
             Catch exErr As Net.WebException
                 ' HttpWebRequest raises a WebException for error statuses, so the status code is
-                ' read from the exception's response.
-                createStatus = CType(exErr.Response, HttpWebResponse).StatusCode
+                ' read from the exception's response. A failure without a response, such as a
+                ' timeout, is passed on to the outer Catch.
+                If exErr.Response Is Nothing Then Throw
+                hwResp = CType(exErr.Response, HttpWebResponse)
+                createStatus = hwResp.StatusCode
 
             End Try
 
-            apiRequest.GetResponse.Close()
+            hwResp.Close()
             apiRequest = Nothing
 
             If createStatus <> HttpStatusCode.NoContent Then

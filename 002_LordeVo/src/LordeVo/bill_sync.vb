@@ -52,8 +52,10 @@ Module bill_sync
             'If the last sync is further back than data_month allows, set it back to the max allowed date range
             If dtLastSync < dtIniSync Then dtLastSync = dtIniSync
         Else
-            ' The first run stores the window start as this element's last sync date.
+            ' The first run stores the window start as this element's last sync date and starts
+            ' from it.
             last_sync.Add(lastSyncKey, mnthsAgoDt)
+            dtLastSync = mnthsAgoDt
         End If
 
         'If the datetime of the last sync in the settings file is equal to the default mnthsAgoDt value
@@ -177,7 +179,16 @@ Module bill_sync
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message, False)
 
+                mainWin.setVisBtn(mainWin.btnBilSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.bilPrg, Visibility.Hidden)
+
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 Exit Sub
             End Try
 
@@ -348,7 +359,16 @@ Module bill_sync
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
 
+            mainWin.setVisBtn(mainWin.btnBilSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.bilPrg, Visibility.Hidden)
+
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
             MoreData = False
             Exit Sub
         End Try
@@ -431,6 +451,7 @@ Module bill_sync
                 Dim retList As IBillRetList = response.Detail
 
                 'Try to get the return count
+                iRecCount = 0
                 Try
                     iRecCount = retList.Count
                 Catch ex As Exception
@@ -462,7 +483,16 @@ Module bill_sync
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message, False)
 
+                mainWin.setVisBtn(mainWin.btnBilSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.bilPrg, Visibility.Hidden)
+
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 MoreData = False
                 Exit Sub
             End Try

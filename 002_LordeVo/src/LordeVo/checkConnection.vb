@@ -23,7 +23,6 @@ Module checkConnection
         If withFetchKey = True Then getSyncKey()
         If verbosity Then WriteLog("Testing Sync Key...")
         Dim request As WebRequest
-        Dim reader As StreamReader
         ' The key goes in the query string here. The check-in sends it in an Authorization header
         ' instead.
         request = WebRequest.Create(syncAPIEndpoint & "auth?synckey=" & sync_key)
@@ -33,10 +32,9 @@ Module checkConnection
         End With
         Dim response As String
         Try
-            reader = New StreamReader(request.GetResponse.GetResponseStream)
-            response = reader.ReadToEnd
-            reader.Close()
-            request.GetResponse.Close()
+            Using resp As WebResponse = request.GetResponse, reader As New StreamReader(resp.GetResponseStream)
+                response = reader.ReadToEnd
+            End Using
             request = Nothing
         Catch ex As Exception
             request = Nothing
@@ -88,7 +86,6 @@ Module checkConnection
             If blnTest Then System.Threading.Thread.Sleep(1000)
         End If
         Dim request As WebRequest
-        Dim reader As StreamReader
         request = WebRequest.Create(syncAPIEndpoint & "service")
         With request
             .Method = "Get"
@@ -96,10 +93,9 @@ Module checkConnection
         End With
         Dim response As String
         Try
-            reader = New StreamReader(request.GetResponse.GetResponseStream)
-            response = reader.ReadToEnd
-            reader.Close()
-            request.GetResponse.Close()
+            Using resp As WebResponse = request.GetResponse, reader As New StreamReader(resp.GetResponseStream)
+                response = reader.ReadToEnd
+            End Using
             request = Nothing
         Catch ex As Exception
             request = Nothing
@@ -172,7 +168,6 @@ Module checkConnection
             mainWin.showPortalConnectBusy()
             If blnTest Then System.Threading.Thread.Sleep(300)
             Dim request As WebRequest
-            Dim reader As StreamReader
             request = WebRequest.Create(syncAPIEndpoint & "checkIn?version=" & appVersion.ToString)
             Dim response As String
 
@@ -182,10 +177,9 @@ Module checkConnection
                 .Timeout = 10000
             End With
             Try
-                reader = New StreamReader(request.GetResponse.GetResponseStream)
-                response = reader.ReadToEnd
-                reader.Close()
-                request.GetResponse.Close()
+                Using resp As WebResponse = request.GetResponse, reader As New StreamReader(resp.GetResponseStream)
+                    response = reader.ReadToEnd
+                End Using
                 request = Nothing
             Catch ex As Exception
                 request = Nothing
@@ -287,8 +281,12 @@ Module checkConnection
                                 SessionManager.BeginSession("", QBFC14Lib.ENOpenMode.omDontCare)
                             Catch ex As Exception
                             End Try
-                            customer_sync.syncBalUpdate()
-                            WriteLog("Balance sync done.")
+                            Try
+                                customer_sync.syncBalUpdate()
+                                WriteLog("Balance sync done.")
+                            Catch ex As Exception
+                                WriteLog(ex.Message)
+                            End Try
                             Try
                                 SessionManager.EndSession()
                             Catch ex As Exception

@@ -70,10 +70,14 @@ Module checkQBConnection
                 QBXMLMajorVersion = 6
                 QBXMLMinorVersion = 0
             End Try
-            ' Only the version text is capped. For example, with a maximum of 13 and a host
-            ' reporting 16.0, QBXMLV becomes "13.0" while the major and minor values stay 16 and
-            ' 0.
-            If QBXMLMajorVersion > maxQBXMLVSupported Then QBXMLV = maxQBXMLVSupported.ToString & ".0"
+            ' The version text and the major and minor values are capped together. For example,
+            ' with a maximum of 13 and a host reporting 16.0, QBXMLV becomes "13.0" and the major
+            ' and minor values become 13 and 0.
+            If QBXMLMajorVersion > maxQBXMLVSupported Then
+                QBXMLV = maxQBXMLVSupported.ToString & ".0"
+                QBXMLMajorVersion = maxQBXMLVSupported
+                QBXMLMinorVersion = 0
+            End If
             QBConnected = True
             mainWin.hideQBConnectBusy()
             mainWin.setQBConnectStatus("connected")

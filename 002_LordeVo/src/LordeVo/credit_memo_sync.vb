@@ -79,12 +79,13 @@ Module credit_memo_sync
         Dim dataSize As Integer = 0
         Try
             cMsgSetResp = SessionManager.DoRequests(cMsgSetReq)
-            ' Parsed as (non-zero and Error) or 500, because And binds tighter than Or. Only the
-            ' credit memo response is checked.
-            If cMsgSetResp.ResponseList.GetAt(0).StatusCode <> 0 And cMsgSetResp.ResponseList.GetAt(0).StatusSeverity = "Error" Or cMsgSetResp.ResponseList.GetAt(0).StatusCode = 500 Then
+            ' Each part is parsed as (non-zero and Error) or 500, because And binds tighter than
+            ' Or. Both the credit memo and the deleted query responses are checked.
+            If cMsgSetResp.ResponseList.GetAt(0).StatusCode <> 0 And cMsgSetResp.ResponseList.GetAt(0).StatusSeverity = "Error" Or cMsgSetResp.ResponseList.GetAt(0).StatusCode = 500 Or
+            cMsgSetResp.ResponseList.GetAt(1).StatusCode <> 0 And cMsgSetResp.ResponseList.GetAt(1).StatusSeverity = "Error" Or cMsgSetResp.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " & cMsgSetResp.ResponseList.GetAt(0).StatusMessage, False)
-                ' Only this error path shows the set-last-sync button and re-enables the sync
-                ' controls. The exception path below does neither.
+                ' This error path and the exception path below both show the set-last-sync button
+                ' and re-enable the sync controls.
                 mainWin.setVisBtn(mainWin.btnCrdSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.crdPrg, Visibility.Hidden)
                 If singleSync Then mainWin.enableSyncControls()
@@ -131,7 +132,10 @@ Module credit_memo_sync
             mainWin.setTextBlockAttr(mainWin.crdProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnCrdSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.crdPrg, Visibility.Hidden)
+            If singleSync Then mainWin.enableSyncControls()
+            If singleSync And blnAutoSyncEnabled Then mainWin.resetAutoSync()
             Exit Sub
         End Try
 

@@ -47,8 +47,9 @@ Module customer_sync
                 queryStartDate = strtdate
             End If
         Else
-            ' On first run, the floor date is stored under this key.
+            ' On first run, the floor date is stored under this key and used as the start date.
             last_sync.Add(qbElementName, enddate)
+            queryStartDate = enddate
         End If
 
         ' Captured before any QuickBooks query, so edits made while this sync runs fall after the
@@ -142,7 +143,16 @@ Module customer_sync
                 End If
             Catch ex As Exception
                 WriteLog("Error: " + ex.Message)
+                mainWin.setVisBtn(mainWin.btnCusSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.cusPrg, Visibility.Hidden)
+                'enable some controls on main form
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+                'restart auto sync timer if enabled
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 Exit Sub
             End Try
 
@@ -257,7 +267,16 @@ Module customer_sync
             mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch ex As Exception
             WriteLog("Error: " + ex.Message)
+            mainWin.setVisBtn(mainWin.btnCusSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.cusPrg, Visibility.Hidden)
+            'enable some controls on main form
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+            'restart auto sync timer if enabled
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
             moreData = False
             Exit Sub
         End Try
@@ -294,7 +313,6 @@ Module customer_sync
         While moreData = True
             With CustomerQ
                 .iteratorID.SetValue(iteratorId)
-                .OwnerIDList.Add("0")
                 .iterator.SetValue(ENiterator.itContinue)
             End With
 
@@ -325,6 +343,7 @@ Module customer_sync
                 End With
                 xmlresp = wresp.ToXMLString
                 Dim custRetList = CType(resp.Detail, ICustomerRetList)
+                custRecordCount = 0
                 Try
                     custRecordCount = custRetList.Count
                 Catch ex As Exception
@@ -350,7 +369,16 @@ Module customer_sync
                 mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, "", Brushes.Black)
             Catch ex As Exception
                 WriteLog("Error: " + ex.Message)
+                mainWin.setVisBtn(mainWin.btnCusSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.cusPrg, Visibility.Hidden)
+                'enable some controls on main form
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+                'restart auto sync timer if enabled
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 moreData = False
                 Exit Sub
             End Try
@@ -441,13 +469,11 @@ Module customer_sync
             ' 120,000 ms is a two-minute timeout.
             .Timeout = 120000
         End With
-        Dim reader As StreamReader
         Dim rawresp As String
         Try
-            reader = New StreamReader(request.GetResponse().GetResponseStream())
-            rawresp = reader.ReadToEnd()
-            reader.Close()
-            request.GetResponse.Close()
+            Using response As WebResponse = request.GetResponse(), reader As New StreamReader(response.GetResponseStream())
+                rawresp = reader.ReadToEnd()
+            End Using
             request = Nothing
         Catch ex As Exception
             mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.ClipboardArrowLeftOutline, Brushes.Green, Visibility.Hidden)
@@ -539,7 +565,9 @@ Module customer_sync
                 .AccountNumber.SetValue(customer.accountNumber)
             Catch ex As Exception
             End Try
-            .ParentRef.ListID.SetValue(customer.parentId)
+            If customer.parentId <> "" Then
+                .ParentRef.ListID.SetValue(customer.parentId)
+            End If
             If customer.customerTypeId <> "" Then
                 .CustomerTypeRef.ListID.SetValue(customer.customerTypeId)
             End If
@@ -732,15 +760,17 @@ Module customer_sync
                 streamWriter.Flush()
                 streamWriter.Close()
             End Using
+            Dim postResponse As HttpWebResponse
             Try
-                Dim postResponse As HttpWebResponse = request.GetResponse()
+                postResponse = request.GetResponse()
                 status = postResponse.StatusCode
             Catch ex As WebException
                 ' An error status arrives as a WebException, and the code is read from its
                 ' response.
-                status = CType(ex.Response, HttpWebResponse).StatusCode
+                postResponse = CType(ex.Response, HttpWebResponse)
+                status = postResponse.StatusCode
             End Try
-            request.GetResponse.Close()
+            postResponse.Close()
             request = Nothing
             ' Any status other than 204, including 200, is treated as a failure and the items are
             ' kept.
@@ -792,13 +822,11 @@ Module customer_sync
             ' 50,000 ms is a 50-second timeout.
             .Timeout = 50000
         End With
-        Dim reader As StreamReader
         Dim rawresp As String
         Try
-            reader = New StreamReader(request.GetResponse().GetResponseStream())
-            rawresp = reader.ReadToEnd()
-            reader.Close()
-            request.GetResponse.Close()
+            Using response As WebResponse = request.GetResponse(), reader As New StreamReader(response.GetResponseStream())
+                rawresp = reader.ReadToEnd()
+            End Using
             request = Nothing
         Catch ex As Exception
             WriteLog("Error!!!")
@@ -869,6 +897,7 @@ Module customer_sync
                     If singleSync And blnAutoSyncEnabled Then
                         mainWin.resetAutoSync()
                     End If
+                    mainWin.setPingTimer(True, 20)
                     mainWin.setQBPollTimer(True)
                     Exit Sub
                 End If

@@ -36,8 +36,10 @@ Module customer_type_sync
                 last_sync_time = arbitrary_past_date
             End If
         Else
-            ' A missing key is seeded with the 1980 date, so later runs always find it.
+            ' A missing key is seeded with the 1980 date, so later runs always find it, and this
+            ' run queries from that date.
             last_sync.Add(last_sync_key, arbitrary_past_date_offset)
+            last_sync_time = arbitrary_past_date_offset
         End If
 
         ' This is taken before the query is sent. It is the value passed to the API as lastSync
@@ -154,7 +156,16 @@ Module customer_type_sync
 
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnCtpSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.ctpPrg, Visibility.Hidden)
+
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
 
             Exit Sub
         End Try

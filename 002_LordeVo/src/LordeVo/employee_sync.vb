@@ -160,7 +160,17 @@ Module employee_sync
 
         Catch e As Exception
             WriteLog("Error: " + e.Message, False)
+            mainWin.setVisBtn(mainWin.btnEmpSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.empPrg, Visibility.Hidden)
+
+            If singleSync = True Then
+                mainWin.enableSyncControls()
+            End If
+
+            If singleSync = True And blnAutoSyncEnabled = True Then
+                mainWin.resetAutoSync()
+            End If
+
             Exit Sub
         End Try
 
@@ -273,10 +283,9 @@ Module employee_sync
         Dim jsonResponse As String
 
         Try
-            Dim objReader As New System.IO.StreamReader(getData.GetResponse.GetResponseStream)
-            jsonResponse = objReader.ReadToEnd
-            objReader.Close()
-            getData.GetResponse.Close()
+            Using objResponse As System.Net.WebResponse = getData.GetResponse, objReader As New System.IO.StreamReader(objResponse.GetResponseStream)
+                jsonResponse = objReader.ReadToEnd
+            End Using
             getData = Nothing
         Catch e As Exception
             mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudDownload, Brushes.Green, Visibility.Hidden)
@@ -515,17 +524,19 @@ Module employee_sync
                 reqStream.Write(byteArray, 0, byteArray.Length)
                 reqStream.Close()
             End Using
+            Dim response As HttpWebResponse = Nothing
             Try
-                Dim response As HttpWebResponse = postData.GetResponse
+                response = postData.GetResponse
                 reportStatus = response.StatusCode
             Catch ex As System.Net.WebException
                 ' An HTTP error status is read from the exception's response. A failure with no
-                ' response, such as a timeout, leaves Response as Nothing, and the resulting
-                ' exception falls to the outer Catch.
-                reportStatus = CType(ex.Response, HttpWebResponse).StatusCode
+                ' response, such as a timeout, is passed on to the outer Catch.
+                If ex.Response Is Nothing Then Throw
+                response = CType(ex.Response, HttpWebResponse)
+                reportStatus = response.StatusCode
             End Try
 
-            postData.GetResponse.Close()
+            response.Close()
             postData = Nothing
 
             ' Only 204 No Content counts as success. A 200 or any other code is reported as an

@@ -71,6 +71,7 @@ Public Class flyoutContent
     End Sub
 
     Private Sub timer1_Tick(sender As Object, e As System.EventArgs) Handles timer1.Tick
+        timer1.IsEnabled = False
         testResult.Text = ""
     End Sub
 

@@ -42,13 +42,13 @@ Module invoice_sync
                 last_sync_date = dataMonthsSetting
             End If
         Else
-            ' Seeds the key with the window start. This run's last_sync_date is not assigned in
-            ' this branch.
+            ' Seeds the key with the window start, and this run starts from it too.
             last_sync.Add(syncKey, dataMonthDate)
+            last_sync_date = dataMonthDate
         End If
 
-        ' True only when the stored time was clamped to the window start. In that case the queries
-        ' below filter by transaction date instead of modified date.
+        ' True on the first run or when the stored time was clamped to the window start. In that
+        ' case the queries below filter by transaction date instead of modified date.
         If last_sync_date = dataMonthDate Then
             blnFirstSync = True
         End If
@@ -91,7 +91,7 @@ Module invoice_sync
         'Deleted Queries
         Dim del_Qrs As ITxnDeletedQuery
         ' Deleted invoices are queried only when the start date is more than a day away from the
-        ' window start. A run clamped to the window start skips this query.
+        ' window start. A first run or a run clamped to the window start skips this query.
         If Math.Abs(DateDiff(DateInterval.Day, last_sync_date, dataMonthsSetting)) > 1 Then
             del_Qrs = requestMsgSet.AppendTxnDeletedQueryRq
             With del_Qrs
@@ -155,7 +155,14 @@ Module invoice_sync
                 End If
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message)
+                mainWin.setVisBtn(mainWin.btnInvSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.invPrg, Visibility.Hidden)
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 Exit Sub
             End Try
 
@@ -331,7 +338,14 @@ Module invoice_sync
 
         Catch ex As Exception
             WriteLog("Error: " & ex.Message)
+            mainWin.setVisBtn(mainWin.btnInvSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.invPrg, Visibility.Hidden)
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
             run_query = False
             Exit Sub
         End Try
@@ -345,7 +359,6 @@ Module invoice_sync
         While run_query = True
 
             With inv_Q
-                .OwnerIDList.Add("0")
                 .IncludeLinkedTxns.SetValue(True)
                 .IncludeLineItems.SetValue(True)
                 ' Reuses the iterator ID from the previous page. Using a stale ID would restart or
@@ -386,6 +399,7 @@ Module invoice_sync
                 responseXML = response.ToXMLString()
                 resp = respI.Detail
 
+                inv_count = 0
                 Try
                     inv_count = resp.Count
                 Catch ex As Exception
@@ -422,7 +436,14 @@ Module invoice_sync
 
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message)
+                mainWin.setVisBtn(mainWin.btnInvSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.invPrg, Visibility.Hidden)
+                If singleSync Then
+                    mainWin.enableSyncControls()
+                End If
+                If singleSync And blnAutoSyncEnabled Then
+                    mainWin.resetAutoSync()
+                End If
                 run_query = False
                 Exit Sub
             End Try
@@ -512,7 +533,6 @@ Module invoice_sync
         WriteLog(procStatusText)
         mainWin.setMDIconAttr(mainWin.invProcIcon, MaterialDesignThemes.Wpf.PackIconKind.Download, Brushes.Green, Visibility.Visible)
         mainWin.setTextBlockAttr(mainWin.invProcStatusText, Visibility.Visible, procStatusText, Brushes.Black)
-        Dim reader As StreamReader
         Dim request As WebRequest = WebRequest.Create(syncAPIEndpoint & "qbInvoices")
 
         With request
@@ -523,10 +543,9 @@ Module invoice_sync
         Dim responseData As String
 
         Try
-            reader = New StreamReader(request.GetResponse().GetResponseStream())
-            responseData = reader.ReadToEnd()
-            reader.Close()
-            request.GetResponse().Close()
+            Using response As WebResponse = request.GetResponse(), reader As New StreamReader(response.GetResponseStream())
+                responseData = reader.ReadToEnd()
+            End Using
             request = Nothing
         Catch ex As Exception
             mainWin.setMDIconAttr(mainWin.invProcIcon, MaterialDesignThemes.Wpf.PackIconKind.Download, Brushes.Green, Visibility.Hidden)
@@ -635,16 +654,18 @@ Module invoice_sync
                 stream.Close()
             End Using
 
+            Dim serverResponse As HttpWebResponse
             Try
-                Dim serverResponse As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+                serverResponse = DirectCast(request.GetResponse(), HttpWebResponse)
                 responseCode = serverResponse.StatusCode
             Catch ex As WebException
                 ' Non-success HTTP statuses raise a WebException, so the status is read from its
                 ' response. If there is no response, the outer catch handles it.
-                responseCode = DirectCast(ex.Response, HttpWebResponse).StatusCode
+                serverResponse = DirectCast(ex.Response, HttpWebResponse)
+                responseCode = serverResponse.StatusCode
             End Try
 
-            request.GetResponse().Close()
+            serverResponse.Close()
             request = Nothing
 
             ' Only 204 No Content counts as success. Any other status, including 200, is logged as

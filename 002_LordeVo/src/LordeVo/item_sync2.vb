@@ -81,6 +81,8 @@ Module item_sync2
                  Or qbSyncResponse.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " & qbSyncResponse.ResponseList.GetAt(0).StatusMessage, False)
                 mainWin.setVisPrg(mainWin.itmPrg, Visibility.Hidden)
+                If singleSync Then mainWin.enableSyncControls()
+                If singleSync And blnAutoSyncEnabled Then mainWin.resetAutoSync()
                 Exit Sub
             End If
 
@@ -122,6 +124,8 @@ Module item_sync2
         Catch exErr As Exception
             WriteLog("Error: " & exErr.Message, False)
             mainWin.setVisPrg(mainWin.itmPrg, Visibility.Hidden)
+            If singleSync Then mainWin.enableSyncControls()
+            If singleSync And blnAutoSyncEnabled Then mainWin.resetAutoSync()
             Exit Sub
         End Try
 

@@ -105,7 +105,7 @@ Module journal_sync
                  Or qbSyncResponse.ResponseList.GetAt(0).StatusCode = 500 Then
                 WriteLog("Error: " & qbSyncResponse.ResponseList.GetAt(0).StatusMessage, False)
 
-                ' Shown only on this error path.
+                ' Shown on this error path and on the exception path below.
                 mainWin.setVisBtn(mainWin.btnJrnSetLastSync, Visibility.Visible)
 
                 mainWin.setVisPrg(mainWin.jrnPrg, Visibility.Hidden)
@@ -167,7 +167,15 @@ Module journal_sync
             mainWin.setTextBlockAttr(mainWin.jrnProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch exErr As Exception
             WriteLog("Error: " & exErr.Message, False)
+            mainWin.setVisBtn(mainWin.btnJrnSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.jrnPrg, Visibility.Hidden)
+            If singleSync = True Then
+                mainWin.enableSyncControls()
+            End If
+            'Restart the auto-sync time if it's enabled
+            If singleSync = True And blnAutoSyncEnabled = True Then
+                mainWin.resetAutoSync()
+            End If
             Exit Sub
         End Try
 

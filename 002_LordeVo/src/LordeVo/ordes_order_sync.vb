@@ -39,11 +39,12 @@ Module ordes_order_sync
             End If
         Else
             last_sync.Add(LST_STR, newLastSync)
+            last_sync_ = newLastSync
         End If
 
-        ' This is true only when the clamp above replaced the stored time, that is, when the
-        ' stored time was older than the data window. Such a run filters orders by transaction
-        ' date instead of modified date.
+        ' This is true on the first run and when the clamp above replaced the stored time, that
+        ' is, when the stored time was older than the data window. Such a run filters orders by
+        ' transaction date instead of modified date.
         If last_sync_ = newLastSync Then
             blnFirstSync = True
         End If
@@ -102,11 +103,13 @@ Module ordes_order_sync
         Try
             responseMsgSet = SessionManager.DoRequests(requestMsgSet)
 
-            ' And binds before Or, so this reads as (nonzero code with Error severity) Or code
-            ' 500. Only the order response is checked, and a code with Info or Warn severity
-            ' passes.
+            ' And binds before Or, so each part reads as (nonzero code with Error severity) Or
+            ' code 500. The order and deleted responses are both checked, and a code with Info or
+            ' Warn severity passes.
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" Or
-            responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
+            responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Or
+            responseMsgSet.ResponseList.GetAt(1).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(1).StatusSeverity = "Error" Or
+            responseMsgSet.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " & responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
                 mainWin.setVisBtn(mainWin.btnOrdSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.ordPrg, Visibility.Hidden)
@@ -170,7 +173,17 @@ Module ordes_order_sync
 
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnOrdSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.ordPrg, Visibility.Hidden)
+
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
+
             ' As with the early return, the sync time is not saved.
             Return
         End Try

@@ -98,10 +98,14 @@ Module payment_method_sync
         Try
             responseSetPmd = SessionManager.DoRequests(requestSetPmd)
 
-            'Check for any QB errors
-            If responseSetPmd.ResponseList.GetAt(0).StatusCode <> 0 And responseSetPmd.ResponseList.GetAt(0).StatusSeverity = "Error" Or responseSetPmd.ResponseList.GetAt(0).StatusCode = 500 Then
+            'Check for any QB errors in the modified and the deleted responses
+            If responseSetPmd.ResponseList.GetAt(0).StatusCode <> 0 And responseSetPmd.ResponseList.GetAt(0).StatusSeverity = "Error" Or responseSetPmd.ResponseList.GetAt(0).StatusCode = 500 Or
+            responseSetPmd.ResponseList.GetAt(1).StatusCode <> 0 And responseSetPmd.ResponseList.GetAt(1).StatusSeverity = "Error" Or responseSetPmd.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " & responseSetPmd.ResponseList.GetAt(0).StatusMessage)
+                mainWin.setVisBtn(mainWin.btnPmdSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.pmdPrg, Visibility.Hidden)
+                If singleSync Then mainWin.enableSyncControls()
+                If singleSync And blnAutoSyncEnabled Then mainWin.resetAutoSync()
                 Exit Sub
             End If
 
@@ -163,7 +167,10 @@ Module payment_method_sync
             ' Any failure exits before setSyncTime, so the next run pulls the same date range
             ' again.
             WriteLog("Error: " & ex.Message)
+            mainWin.setVisBtn(mainWin.btnPmdSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.pmdPrg, Visibility.Hidden)
+            If singleSync Then mainWin.enableSyncControls()
+            If singleSync And blnAutoSyncEnabled Then mainWin.resetAutoSync()
             Exit Sub
         End Try
 

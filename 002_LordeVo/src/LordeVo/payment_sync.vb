@@ -40,9 +40,11 @@ Module payment_sync
             End If
         Else
             last_sync.Add(lastSyncMetaName, curSyncTime)
+            last_sync_time = curSyncTime
         End If
-        ' This is true only when the stored time fell before the data_months window and was
-        ' clamped to it. Such a run then filters by transaction date instead of modified date.
+        ' This is true on the first run and when the stored time fell before the data_months
+        ' window and was clamped to it. Such a run then filters by transaction date instead of
+        ' modified date.
         If last_sync_time = curSyncTime Then blnFlatLastSyncTime = True
 
         ' This is captured before any QuickBooks query, so changes made while this run is in
@@ -151,7 +153,10 @@ Module payment_sync
                 End If
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message, False)
+                mainWin.setVisBtn(mainWin.btnPaySetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.payPrg, Visibility.Hidden)
+                If singleSync = True Then mainWin.enableSyncControls()
+                If singleSync = True And blnAutoSyncEnabled Then mainWin.resetAutoSync()
                 Exit Sub
             End Try
 
@@ -253,7 +258,10 @@ Module payment_sync
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnPaySetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.payPrg, Visibility.Hidden)
+            If singleSync = True Then mainWin.enableSyncControls()
+            If singleSync = True And blnAutoSyncEnabled Then mainWin.resetAutoSync()
             blnContinue = False
             Exit Sub
 
@@ -311,6 +319,7 @@ Module payment_sync
                 responseXML = responseMsgSet.ToXMLString
                 response = responseMsgSet.ResponseList.GetAt(0)
                 Dim qbxml_data As QBFC14Lib.IReceivePaymentRetList = response.Detail
+                detailCount = 0
                 Try
                     detailCount = qbxml_data.Count
                 Catch ex As Exception
@@ -339,7 +348,10 @@ Module payment_sync
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, "", Brushes.Black)
             Catch ex As Exception
                 WriteLog("Error: " & ex.Message, False)
+                mainWin.setVisBtn(mainWin.btnPaySetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.payPrg, Visibility.Hidden)
+                If singleSync = True Then mainWin.enableSyncControls()
+                If singleSync = True And blnAutoSyncEnabled Then mainWin.resetAutoSync()
                 blnContinue = False
                 Exit Sub
             End Try
@@ -420,13 +432,11 @@ Module payment_sync
             ' Catch below.
             .Timeout = 10000
         End With
-        Dim sr_payments As System.IO.StreamReader
         Dim responseData As String
         Try
-            sr_payments = New System.IO.StreamReader(payments_request.GetResponse.GetResponseStream)
-            responseData = sr_payments.ReadToEnd
-            sr_payments.Close()
-            payments_request.GetResponse.Close()
+            Using payments_response As System.Net.WebResponse = payments_request.GetResponse, sr_payments As New System.IO.StreamReader(payments_response.GetResponseStream)
+                responseData = sr_payments.ReadToEnd
+            End Using
             payments_request = Nothing
         Catch ex As Exception
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.AliensOutline, Brushes.Green, Visibility.Hidden)
@@ -594,9 +604,10 @@ Module payment_sync
             Catch ex As System.Net.WebException
                 ' Error statuses arrive as a WebException, so the code is read from its response.
                 ' When there is no response at all, the outer Catch handles it.
-                responseStatusCode = CType(ex.Response, System.Net.HttpWebResponse).StatusCode
+                httpRes = CType(ex.Response, System.Net.HttpWebResponse)
+                responseStatusCode = httpRes.StatusCode
             End Try
-            webRequest.GetResponse.Close()
+            httpRes.Close()
             webRequest = Nothing
             ' Only 204 No Content counts as success. Any other status, including 200, is reported
             ' as an error and the items are kept.

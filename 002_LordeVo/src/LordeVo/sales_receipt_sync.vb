@@ -39,10 +39,11 @@ Module sales_receipt_sync
             End If
         Else
             last_sync.Add(LST_STR, newLastSync)
+            last_sync_ = newLastSync
         End If
 
-        ' Set only when the stored time was clamped to the window start. Receipts are then picked
-        ' by transaction date, not by modified date.
+        ' Set on the first run and when the stored time was clamped to the window start. Receipts
+        ' are then picked by transaction date, not by modified date.
         If last_sync_ = newLastSync Then
             blnFirstSync = True
         End If
@@ -96,10 +97,12 @@ Module sales_receipt_sync
         Try
             responseMsgSet = SessionManager.DoRequests(requestMsgSet)
 
-            ' And is evaluated before Or. Only the receipt response is checked, and Info or Warn
-            ' severities go through.
+            ' And is evaluated before Or. The receipt and deleted responses are both checked, and
+            ' Info or Warn severities go through.
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" Or
-            responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
+            responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Or
+            responseMsgSet.ResponseList.GetAt(1).StatusCode <> 0 And responseMsgSet.ResponseList.GetAt(1).StatusSeverity = "Error" Or
+            responseMsgSet.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " & responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
                 mainWin.setVisBtn(mainWin.btnSalSetLastSync, Visibility.Visible)
                 mainWin.setVisPrg(mainWin.salPrg, Visibility.Hidden)
@@ -164,7 +167,17 @@ Module sales_receipt_sync
             mainWin.setTextBlockAttr(mainWin.salProcStatusText, Visibility.Visible, "", Brushes.Black)
         Catch ex As Exception
             WriteLog("Error: " & ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnSalSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.salPrg, Visibility.Hidden)
+
+            If singleSync Then
+                mainWin.enableSyncControls()
+            End If
+
+            If singleSync And blnAutoSyncEnabled Then
+                mainWin.resetAutoSync()
+            End If
+
             ' No sync time is saved after an exception.
             Return
         End Try

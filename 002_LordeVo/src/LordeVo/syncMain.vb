@@ -263,10 +263,9 @@ Module syncMain
         End With
         Dim response As String
         Try
-            Dim reader As New StreamReader(request.GetResponse.GetResponseStream)
-            response = reader.ReadToEnd
-            reader.Close()
-            request.GetResponse.Close()
+            Using resp As WebResponse = request.GetResponse, reader As New StreamReader(resp.GetResponseStream)
+                response = reader.ReadToEnd
+            End Using
             request = Nothing
         Catch ex As Exception
             request = Nothing
@@ -350,6 +349,7 @@ Module syncMain
                 ' An error status arrives as an exception; with no response at all the outer
                 ' handler reports it.
                 StatusResult = CType(ex.Response, HttpWebResponse).StatusCode
+                ex.Response.Close()
             End Try
             request = Nothing
             reqResult.httpStatusResult = StatusResult.ToString

@@ -23,13 +23,11 @@ Module syncTimes
             .Method = "Get"
             .Timeout = 10000
         End With
-        Dim allTimesStream As StreamReader
         Dim allTimesResults As String
         Try
-            allTimesStream = New StreamReader(request.GetResponse.GetResponseStream())
-            allTimesResults = allTimesStream.ReadToEnd()
-            allTimesStream.Close()
-            request.GetResponse.Close()
+            Using resp As WebResponse = request.GetResponse(), allTimesStream As New StreamReader(resp.GetResponseStream())
+                allTimesResults = allTimesStream.ReadToEnd()
+            End Using
             request = Nothing
         Catch ex As Exception
             ' Any failure returns silently. last_sync is left as it was, and no default times are
@@ -82,10 +80,9 @@ Module syncTimes
                 dataStream.Write(byteArray, 0, byteArray.Length)
                 dataStream.Close()
             End Using
-            Dim allTimesStream = New StreamReader(request.GetResponse.GetResponseStream())
-            Dim allTimesResults = allTimesStream.ReadToEnd()
-            allTimesStream.Close()
-            request.GetResponse.Close()
+            Using resp As WebResponse = request.GetResponse(), allTimesStream As New StreamReader(resp.GetResponseStream())
+                Dim allTimesResults = allTimesStream.ReadToEnd()
+            End Using
             request = Nothing
         Catch ex As Exception
             request = Nothing

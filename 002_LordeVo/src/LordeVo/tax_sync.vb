@@ -58,6 +58,7 @@ Module tax_sync
         Else
             ' The element with key sync_type does not exist
             last_sync.Add(sync_type, set_last_syncdt)
+            sync_time = set_last_syncdt
 
         End If
 
@@ -105,19 +106,14 @@ Module tax_sync
         ' so the same window is queried next run.
         Try
             Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
-            ' And binds tighter than Or, so this reads (code <> 0 And severity = "Error") Or code
-            ' = 500.
+            ' And binds tighter than Or, so each response reads (code <> 0 And severity =
+            ' "Error") Or code = 500. The tax code and deleted responses are both checked.
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 _
             And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" _
-            Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
-                WriteLog("Error: " + responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
-                mainWin.setVisPrg(mainWin.taxPrg, Visibility.Hidden)
-                Return
-            End If
-
-            If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 _
-            And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" _
-            Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
+            Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 _
+            Or responseMsgSet.ResponseList.GetAt(1).StatusCode <> 0 _
+            And responseMsgSet.ResponseList.GetAt(1).StatusSeverity = "Error" _
+            Or responseMsgSet.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " + responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
                 'Restore the Set Last Sync button
                 mainWin.setVisBtn(mainWin.btnTaxSetLastSync, Visibility.Visible)
@@ -183,7 +179,10 @@ Module tax_sync
 
         Catch ex As Exception
             WriteLog("Error: " + ex.Message, False)
+            mainWin.setVisBtn(mainWin.btnTaxSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.taxPrg, Visibility.Hidden)
+            If singleSync = True Then mainWin.enableSyncControls()
+            If singleSync = True And blnAutoSyncEnabled = True Then mainWin.resetAutoSync()
             Return
         End Try
 

@@ -51,6 +51,7 @@ Module term_sync
         Else
             ' The element with key sync_type does not exist
             last_sync.Add(sync_type, set_last_syncdt)
+            sync_time = set_last_syncdt
 
         End If
 
@@ -95,11 +96,14 @@ Module term_sync
         Try
             Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
 
-            ' Evaluated as (code <> 0 And severity = "Error") Or code = 500, since And binds
-            ' before Or.
+            ' Each response is evaluated as (code <> 0 And severity = "Error") Or code = 500,
+            ' since And binds before Or. The terms and deleted responses are both checked.
             If responseMsgSet.ResponseList.GetAt(0).StatusCode <> 0 _
             And responseMsgSet.ResponseList.GetAt(0).StatusSeverity = "Error" _
-            Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 Then
+            Or responseMsgSet.ResponseList.GetAt(0).StatusCode = 500 _
+            Or responseMsgSet.ResponseList.GetAt(1).StatusCode <> 0 _
+            And responseMsgSet.ResponseList.GetAt(1).StatusSeverity = "Error" _
+            Or responseMsgSet.ResponseList.GetAt(1).StatusCode = 500 Then
                 WriteLog("Error: " + responseMsgSet.ResponseList.GetAt(0).StatusMessage, False)
                 'Restore the Set Last Sync button
                 mainWin.setVisBtn(mainWin.btnTrmSetLastSync, Visibility.Visible)
@@ -163,7 +167,10 @@ Module term_sync
         Catch ex As Exception
             WriteLog("Error: " + ex.Message, False)
             'reset to original status
+            mainWin.setVisBtn(mainWin.btnTrmSetLastSync, Visibility.Visible)
             mainWin.setVisPrg(mainWin.trmPrg, Visibility.Hidden)
+            If singleSync = True Then mainWin.enableSyncControls()
+            If singleSync = True And blnAutoSyncEnabled = True Then mainWin.resetAutoSync()
             Return
         End Try
 

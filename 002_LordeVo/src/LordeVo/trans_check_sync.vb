@@ -38,10 +38,9 @@ Module trans_check_sync
 			End With
 			Dim response As String
 			Try
-				Dim sr As StreamReader = New StreamReader(mainRequest.GetResponse().GetResponseStream())
-				response = sr.ReadToEnd()
-				sr.Close()
-				mainRequest.GetResponse().Close()
+				Using resp As WebResponse = mainRequest.GetResponse(), sr As New StreamReader(resp.GetResponseStream())
+					response = sr.ReadToEnd()
+				End Using
 				mainRequest = Nothing
 			Catch ex As Exception
 				mainWin.setMDIconAttr(mainWin.chkProcIcon, CType(472, PackIconKind), Brushes.Green, Visibility.Hidden)
@@ -53,10 +52,15 @@ Module trans_check_sync
 					mainWin.setMDIconAttr(mainWin.chkProcIcon, CType(1325, PackIconKind), Brushes.DarkGreen, Visibility.Hidden)
 					mainWin.setTextBlockAttr(mainWin.chkProcStatusText, Visibility.Hidden, "", Brushes.Black)
 					mainWin.setVisPrg(mainWin.chkPrg, Visibility.Hidden)
+					mainWin.setVisBtn(mainWin.btnCancelSyncJob, Visibility.Hidden)
+					mainWin.enableSyncControls()
+					If blnAutoSyncEnabled And Not mainWin.autoSyncTimer.IsEnabled Then
+						mainWin.resetAutoSync()
+					End If
+					mainWin.setTextBlockAttr(mainWin.txtNextSync, Visibility.Hidden, "", CType(New BrushConverter().ConvertFrom("#dee3e5"), SolidColorBrush))
 				End If
 
 				WriteLog("Error retrieving " & dataElements(elementName).descriptionPlural & ": " & ex.Message, False)
-				' The one-off sync cleanup below is skipped on this path.
 				Exit Sub
 			End Try
 
@@ -149,15 +153,17 @@ Module trans_check_sync
 
 			'will fire an error if response is an error (4xx or 5xx)
 			Dim httpResponse As HttpStatusCode
+			Dim feedbackResponse As HttpWebResponse = Nothing
 			Try
 				' A 4xx or 5xx status raises WebException, so the status code is read from the
 				' exception's response instead.
-				httpResponse = DirectCast(mainRequest.GetResponse(), HttpWebResponse).StatusCode
+				feedbackResponse = DirectCast(mainRequest.GetResponse(), HttpWebResponse)
 			Catch ex As WebException
-				httpResponse = DirectCast(ex.Response, HttpWebResponse).StatusCode
+				feedbackResponse = DirectCast(ex.Response, HttpWebResponse)
 			End Try
+			httpResponse = feedbackResponse.StatusCode
 
-			mainRequest.GetResponse().Close()
+			feedbackResponse.Close()
 			mainRequest = Nothing
 
 			'write result to log
