@@ -1,6 +1,6 @@
 #!/bin/bash
 # Starts the Windows Forms sync program here with its stand-ins: builds, makes the loopback HTTPS
-# certificate, starts the portal stand-in (and on port+1 the update host), seeds Mono's registry
+# certificate, starts the portal stand-in (and on port+1 the update host's proxy), seeds Mono's registry
 # with the Windows keys Form1_Load reads, puts explorer.exe / msiexec stand-ins on PATH, points
 # the program's `server` setting at the portal, gives the QuickBooks stand-in a working copy of its company file, then runs App.exe
 # on the display (Xvfb when there is none). The portal stops when the program ends.
@@ -26,7 +26,7 @@ for i in $(seq 30); do
   curl -s -o /dev/null --cacert "$ca" -d synckey= "https://localhost:$port/ws2/synch/authCheck.html" && break
   sleep 1
 done
-echo "portal stand-in: https://localhost:$port/, update host through http_proxy http://localhost:$((port + 1))/ (CA $ca, log $work/portal.log)"
+echo "portal stand-in: https://localhost:$port/, update host (HTTPS on port $((port + 2))) through http_proxy http://localhost:$((port + 1))/ (CA $ca, log $work/portal.log)"
 
 # 4. QuickBooks stand-in company file (a working copy; adds and mods are written to it)
 export QB_COMPANY_FILE=${QB_COMPANY_FILE:-$work/company.xml}

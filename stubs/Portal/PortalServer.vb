@@ -3,7 +3,8 @@
 ' format the program reads (ADO XML recordsets, JSON, text), with its state seeded from a data
 ' file and kept in memory. Tests start it in-process (Start/Stop) and read or set its state; the
 ' account_status subscription gate answers "0|<notice>" unless a test sets PortalAccount.Active.
-' It also stands in for the update host the update dialog downloads the installer from.
+' It also stands in for the update host the update dialog downloads the installer from (HTTPS,
+' reached through a CONNECT proxy the program finds in http_proxy).
 Imports System.Collections.Specialized
 Imports System.IO
 Imports System.Net
@@ -28,16 +29,57 @@ Public Class PortalServer
         Return ca
     End Function
 
-    ''' <summary>updatePort, when given, also serves GET /downloads/&lt;installer&gt; on plain HTTP for any host name (the update host, reached through http_proxy).</summary>
+    ''' <summary>
+    ''' updatePort, when given, is the update host's proxy (http_proxy): it tunnels CONNECT to an
+    ''' HTTPS listener on updatePort + 1 that serves GET /downloads/&lt;installer&gt; for any host name.
+    ''' </summary>
     Public Sub Start(ByVal port As Integer, ByVal dataFile As String, Optional ByVal updatePort As Integer = 0)
         Load(dataFile)
         EnsureCertificate(port)
         m_listener = New HttpListener
         m_listener.Prefixes.Add("https://localhost:" & port & "/")
-        If updatePort > 0 Then m_listener.Prefixes.Add("http://*:" & updatePort & "/")
+        If updatePort > 0 Then
+            EnsureCertificate(updatePort + 1)
+            m_listener.Prefixes.Add("https://*:" & (updatePort + 1) & "/")
+            Dim proxy As New Sockets.TcpListener(IPAddress.Loopback, updatePort)
+            proxy.Start()
+            Dim tp As New Thread(Sub() Tunnel(proxy, updatePort + 1)) With {.IsBackground = True}
+            tp.Start()
+        End If
         m_listener.Start()
         Dim t As New Thread(AddressOf Listen) With {.IsBackground = True}
         t.Start()
+    End Sub
+
+    ''' <summary>The update host's proxy: answers CONNECT, then passes the bytes both ways to the HTTPS listener.</summary>
+    Private Sub Tunnel(ByVal proxy As Sockets.TcpListener, ByVal httpsPort As Integer)
+        While True
+            Dim client = proxy.AcceptTcpClient()
+            ThreadPool.QueueUserWorkItem(Sub()
+                                             Try
+                                                 Dim s = client.GetStream()
+                                                 ' the request head ends with an empty line
+                                                 Dim head As New StringBuilder
+                                                 While Not head.ToString.EndsWith(vbCrLf & vbCrLf)
+                                                     Dim b = s.ReadByte()
+                                                     If b < 0 Then Exit While
+                                                     head.Append(ChrW(b))
+                                                 End While
+                                                 Console.WriteLine(head.ToString.Split(ChrW(13))(0) & " -> update host")
+                                                 If head.ToString.StartsWith("CONNECT ") Then
+                                                     Using server As New Sockets.TcpClient("localhost", httpsPort)
+                                                         Dim ok = Encoding.ASCII.GetBytes("HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
+                                                         s.Write(ok, 0, ok.Length)
+                                                         Dim up = server.GetStream()
+                                                         Tasks.Task.WaitAny(s.CopyToAsync(up), up.CopyToAsync(s))
+                                                     End Using
+                                                 End If
+                                                 client.Close()
+                                             Catch ex As Exception
+                                                 Console.Error.WriteLine("update host: " & ex.Message)
+                                             End Try
+                                         End Sub)
+        End While
     End Sub
 
     Public Sub [Stop]()

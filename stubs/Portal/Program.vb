@@ -7,7 +7,7 @@ Module Program
         Dim server As New PortalServer
         server.Start(port, data, updatePort)
         Console.WriteLine("Portal stand-in listening on https://localhost:" & port & "/ (data: " & data & ")" &
-            If(updatePort > 0, ", update host on http://*:" & updatePort & "/downloads/", ""))
+            If(updatePort > 0, ", update host through the proxy http://localhost:" & updatePort & "/ (HTTPS on port " & (updatePort + 1) & ")", ""))
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
 End Module

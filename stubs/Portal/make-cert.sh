@@ -1,6 +1,7 @@
 #!/bin/bash
 # Loopback HTTPS for the portal stand-in under Mono. A local CA (made once, in $PORTAL_CA_DIR or
-# ~/.config/.mono/portal-ca) signs a certificate for DNS:localhost; cert-sync --user makes Mono
+# ~/.config/.mono/portal-ca) signs a certificate for DNS:localhost and the update host's name
+# (DNS:www.sync-updates.example, which the update dialog downloads from); cert-sync --user makes Mono
 # trust the CA; HttpListener finds the certificate and key for port N in
 # ~/.config/.mono/httplistener/N.cer and N.pvk. Usage: make-cert.sh [port]; prints the CA file.
 # Mono cannot use a key whose private parts are shorter than their full length (a leading zero
@@ -16,7 +17,8 @@ if [ ! -f "$ca/ca.pem" ]; then
     -addext "keyUsage=critical,keyCertSign,cRLSign" 2>/dev/null
   cert-sync --user "$ca/ca.pem" >/dev/null
 fi
-if [ ! -f "$hl/$port.cer" ] || [ "$ca/ca.pem" -nt "$hl/$port.cer" ]; then
+if [ ! -f "$hl/$port.cer" ] || [ "$ca/ca.pem" -nt "$hl/$port.cer" ] ||
+   ! openssl x509 -inform DER -in "$hl/$port.cer" -noout -ext subjectAltName 2>/dev/null | grep -q www.sync-updates.example; then
   # bytes of each part of the key, leading zeros left out: 256 for the modulus and private exponent, 128 for the rest
   full='modulus 256 privateExponent 256 prime1 128 prime2 128 exponent1 128 exponent2 128 coefficient 128 '
   rm -f "$ca/localhost.key"
@@ -29,7 +31,7 @@ if [ ! -f "$hl/$port.cer" ] || [ "$ca/ca.pem" -nt "$hl/$port.cer" ]; then
     openssl genrsa -out "$ca/localhost.key" 2048 2>/dev/null
   done
   openssl req -new -key "$ca/localhost.key" -out "$ca/localhost.csr" -subj "/CN=localhost"
-  printf 'subjectAltName=DNS:localhost\nbasicConstraints=CA:FALSE\nextendedKeyUsage=serverAuth\n' > "$ca/localhost.ext"
+  printf 'subjectAltName=DNS:localhost,DNS:www.sync-updates.example\nbasicConstraints=CA:FALSE\nextendedKeyUsage=serverAuth\n' > "$ca/localhost.ext"
   openssl x509 -req -in "$ca/localhost.csr" -CA "$ca/ca.pem" -CAkey "$ca/ca.key" -CAcreateserial \
     -days 825 -extfile "$ca/localhost.ext" -out "$ca/localhost.pem" 2>/dev/null
   openssl x509 -in "$ca/localhost.pem" -outform DER -out "$hl/$port.cer"

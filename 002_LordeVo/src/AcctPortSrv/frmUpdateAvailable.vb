@@ -23,7 +23,7 @@ Public Class frmUpdateAvailable
         ProgressBar1.Visible = True
         Label2.Text = ""
         Label2.Visible = True
-        Dim gotoURL As String = "http://www.sync-updates.example/downloads/" + Form1.InstallerFile
+        Dim gotoURL As String = "https://www.sync-updates.example/downloads/" + Form1.InstallerFile
         WC.DownloadFileAsync(New Uri(gotoURL), dloadPath)
 
     End Sub
