@@ -13,7 +13,7 @@ mkdir -p "$work/bin"
 
 # 1. build
 dotnet build "$root/stubs/Portal/Portal.vbproj" -nologo -v q
-dotnet build "$root/002_LordeVo/src/App.vbproj" -nologo -v q || echo "start.sh: App.vbproj does not build" >&2
+dotnet build "$root/LordeVo/src/App.vbproj" -nologo -v q || echo "start.sh: App.vbproj does not build" >&2
 
 # 2. certificate, 3. portal
 ca=$(bash "$root/stubs/Portal/make-cert.sh" "$port")
@@ -48,7 +48,7 @@ export PATH=$work/bin:$PATH
 
 # 7. the program's `server` user setting. Mono keeps My.Settings (class My.MySettings) in
 #    ~/.local/share/<AssemblyCompany>/App.exe_Url_<sha1 of the exe's file:// URL>/user.config
-app=$(ls "$root"/002_LordeVo/src/bin/*/net48/App.exe 2>/dev/null | head -1)
+app=$(ls "$root"/LordeVo/src/bin/*/net48/App.exe 2>/dev/null | head -1)
 if [ -n "$app" ]; then
   app=$(realpath "$app")
   company=$(monodis --customattr "$app" | sed -n 's/.*AssemblyCompanyAttribute.*(string) \["\(.*\)"\].*/\1/p' | head -1)
@@ -81,6 +81,6 @@ fi
 export LANG=en_US.UTF-8 MONO_IOMAP=all
 # the update dialog's download goes through the portal stand-in's update host; the portal itself is reached directly
 export http_proxy=http://localhost:$((port + 1))/ no_proxy=localhost
-[ -n "$app" ] || { echo "start.sh: no 002_LordeVo/src/bin/*/net48/App.exe" >&2; exit 1; }
+[ -n "$app" ] || { echo "start.sh: no LordeVo/src/bin/*/net48/App.exe" >&2; exit 1; }
 cd "$(dirname "$app")"
 if [ -n "$DISPLAY" ]; then mono "$app"; else xvfb-run -a mono "$app"; fi
