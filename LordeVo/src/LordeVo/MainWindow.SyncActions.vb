@@ -18,7 +18,7 @@ Partial Public Class MainWindow
     Private setLastSyncElement As String = ""
 
     ''' <summary>
-    ''' The handlers written in MainWindow.2 are joined to their controls and timer here, once the
+    ''' The handlers written in MainWindow.Scheduler are joined to their controls and timer here, once the
     ''' constructor has created the timers.
     ''' </summary>
     Private Sub joinSchedulerHandlers(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
