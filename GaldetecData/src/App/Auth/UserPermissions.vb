@@ -99,7 +99,7 @@ Public Class UserPermissions
     ''' </summary>
     Private _admin_access As Boolean = False
     Private _dru_access As Boolean = False
-    Private _dru_admim As Boolean = False
+    Private _dru_admin As Boolean = False
     Private _customer_access As Boolean = False
     Private _employee_access As Boolean = False
     Private _vendor_access As Boolean = False
@@ -133,12 +133,12 @@ Public Class UserPermissions
     ''' </summary>
     Public Property dru_admin As Boolean
         Get
-            ' Stored in _dru_admim, a field separate from _dru_access, so setting dru_admin does
+            ' Stored in _dru_admin, a field separate from _dru_access, so setting dru_admin does
             ' not turn on dru_access.
-            Return _dru_admim
+            Return _dru_admin
         End Get
         Set(value As Boolean)
-            _dru_admim = value
+            _dru_admin = value
         End Set
     End Property
 
