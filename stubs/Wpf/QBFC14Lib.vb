@@ -138,7 +138,6 @@ Namespace QBFC14Lib
     End Interface
 
     Public Interface IResponseList
-        ReadOnly Property Count As Integer
         Function GetAt(index As Integer) As IResponse
     End Interface
 
@@ -246,7 +245,6 @@ Namespace QBFC14Lib
     End Interface
 
     Public Interface IVendorListFilter
-        ReadOnly Property MaxReturned As IQBIntType
         ReadOnly Property ActiveStatus As IQBENActiveStatusType
         ReadOnly Property FromModifiedDate As IQBDateTimeType
     End Interface
@@ -283,7 +281,6 @@ Namespace QBFC14Lib
     End Interface
 
     Public Interface ITxnFilterNoAccount
-        ReadOnly Property MaxReturned As IQBIntType
         ReadOnly Property ORDateRangeFilter As IORDateRangeFilter
     End Interface
 
