@@ -6,7 +6,7 @@ Namespace AcctPortSrv
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSync.Click
+    Private Sub btnSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSync.Click
         Call Check_Service_Status()
         If Test_Login(sync_key.Text) Then
             ' The all-types path goes straight to SyncData, without the connection check or
