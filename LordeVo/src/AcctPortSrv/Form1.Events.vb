@@ -121,11 +121,9 @@ Partial Public Class Form1
         SyncLogWriter = New LogWriter()
         enable_logging = True
 
-        Dim j As Integer
-        j = 0
         ' If no item of ComboXHours equals syncevery, the selection is left as it is. Setting
         ' SelectedIndex fires SelectedIndexChanged, which writes the same value back to syncevery.
-        For i As Integer = j To ComboXHours.Items.Count - 1
+        For i As Integer = 0 To ComboXHours.Items.Count - 1
             If ComboXHours.Items.Item(i) = My.Settings.syncevery Then
                 ComboXHours.SelectedIndex = i
                 Exit For

@@ -42,9 +42,7 @@ Partial Public Class Form1
                 ' The status reply is "0|message" when the account is refused, and the notice is
                 ' the text after the bar.
                 mArray = Split(result_string, "|")
-                Dim notice As String
-                notice = mArray(1)
-                MsgBox(notice, MsgBoxStyle.Information, "QuadeTo.com Account Notice")
+                MsgBox(mArray(1), MsgBoxStyle.Information, "QuadeTo.com Account Notice")
                 ' The tray icon is disposed before quitting so it does not stay in the
                 ' notification area.
                 NIcon.Dispose()

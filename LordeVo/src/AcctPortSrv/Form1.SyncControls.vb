@@ -314,7 +314,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub chkEnableSync_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEnableSync.CheckedChanged
-        Dim Hr24 As Date
         If chkEnableSync.Checked = True Then
             ' auto_sync is saved as True before the key is checked; a failed check or missing
             ' Account ID or password clears the box, and the re-entered handler saves it as False
@@ -329,18 +328,15 @@ Partial Public Class Form1
                         If MsgBox("Do you want your first sync to run now?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then 'yes
                             ' A one-second delay makes the first run fall due on the next timer
                             ' tick.
-                            Hr24 = DateAdd(DateInterval.Second, 1, Now) 'run in 1 second
-                            NextSyncTime = Hr24
+                            NextSyncTime = DateAdd(DateInterval.Second, 1, Now) 'run in 1 second
                             lblNextTime.Text = NextSyncTime.ToString
                         Else 'no
                             ' syncevery is read as a number of hours.
-                            Hr24 = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
-                            NextSyncTime = Hr24
+                            NextSyncTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
                             lblNextTime.Text = NextSyncTime.ToString
                         End If
                     Else
-                        Hr24 = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
-                        NextSyncTime = Hr24
+                        NextSyncTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
                         lblNextTime.Text = NextSyncTime.ToString
                     End If
                     lblNextSyncAt.Visible = True

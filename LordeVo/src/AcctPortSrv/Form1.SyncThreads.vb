@@ -322,7 +322,6 @@ Partial Public Class Form1
             Dim sqlServerSyncRS As Object, oStream As Object
 
             Try
-                Dim result As Boolean
                 WriteLog("Processing Query")
                 oStream = CreateObject("ADODB.Stream")
                 oStream.Open()
@@ -343,8 +342,7 @@ Partial Public Class Form1
                     next_cf_name = sqlServerSyncRS("content_key").Value
                     next_cf_value = sqlServerSyncRS("content_value").Value
                     If next_cf_value <> "" Then
-                        result = cus.UpdateCustomField(next_cf_name, next_cf_value)
-                        If result Then
+                        If cus.UpdateCustomField(next_cf_name, next_cf_value) Then
                             WriteLog("Updated custom field: " & next_cf_name)
                         Else
                             WriteLog("Error updating custom field: " & cus.LastError)
@@ -564,8 +562,7 @@ Partial Public Class Form1
                                         If chkEnableSync.Checked Then
                                             ' Example: with syncevery = 4 and the run ending at 13:00, the next sync is shown as
                                             ' 17:00 the same day.
-                                            Dim atime As DateTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
-                                            NextSyncTime = atime
+                                            NextSyncTime = DateAdd(DateInterval.Hour, My.Settings.syncevery, Now)
                                             lblNextTime.Text = NextSyncTime.ToShortDateString & " " & NextSyncTime.ToShortTimeString
                                             lblNextSyncAt.Visible = True
                                             lblNextTime.Visible = True
@@ -573,8 +570,7 @@ Partial Public Class Form1
                                     End Sub))
     End Sub
     Private Sub SyncData()
-        Dim QBConnected As Boolean = CheckQuickBooksConnection()
-        If QBConnected = True Then
+        If CheckQuickBooksConnection() = True Then
             ' QBCS is built only after the connection check succeeds. The early exit leaves the
             ' buttons and any running thread as they were.
             QBCS = "ApplicationName='QuadeTo' QBXMLVersion='" & QBXMLV & "'"
@@ -582,8 +578,7 @@ Partial Public Class Form1
             MsgBox("Unable to connect to QuickBooks.  Make sure QuickBooks is running.", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
-        Dim QBParams As Boolean = Check_Params()
-        If QBParams = True Then
+        If Check_Params() = True Then
             ' The buttons are disabled before the thread starts because the timer first checks the
             ' thread only after 300 ms. Without this, a click queued in that gap could start a
             ' second sync.
