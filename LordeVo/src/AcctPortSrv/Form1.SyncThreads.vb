@@ -91,7 +91,7 @@ Partial Public Class Form1
 
         Catch ex As Exception
             setting_active = False
-            setting_notes = "The service could not be reached.  Check your network and/or internet settings. Error: " & ex.Message.ToString
+            setting_notes = "The service could not be reached.  Check your network and/or internet settings. Error: " & ex.Message
             Exit Sub
         End Try
 
