@@ -606,11 +606,11 @@ Partial Public Class Form1
     ''' </summary>
     Public Shared Function ChangeOpacity(ByVal img As System.Drawing.Image, ByVal width As Integer, ByVal height As Integer, ByVal opacityvalue As Single) As Bitmap
         Dim bmp As New Bitmap(width, height) ' Determining Height and Width of the Image
-        Using graphics__1 As Graphics = Graphics.FromImage(bmp), imgAttribute As New ImageAttributes()
+        Using g As Graphics = Graphics.FromImage(bmp), imgAttribute As New ImageAttributes()
             Dim colormatrix As New ColorMatrix()
             colormatrix.Matrix33 = opacityvalue
             imgAttribute.SetColorMatrix(colormatrix, ColorMatrixFlag.[Default], ColorAdjustType.Bitmap)
-            graphics__1.DrawImage(img, New Rectangle(0, 0, bmp.Width, bmp.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, imgAttribute)
+            g.DrawImage(img, New Rectangle(0, 0, bmp.Width, bmp.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, imgAttribute)
         End Using
         Return bmp
     End Function

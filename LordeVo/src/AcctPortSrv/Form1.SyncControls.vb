@@ -388,28 +388,28 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Function MySQLDate(ByVal strDate As Date) As String
-        Return QBDate(strDate)
+    Private Function MySQLDate(ByVal dateValue As Date) As String
+        Return QBDate(dateValue)
     End Function
 
-    Private Function MySQLDateTime(ByVal strDate As Date) As String
+    Private Function MySQLDateTime(ByVal dateValue As Date) As String
 
-        Dim strResult As String = QBDate(strDate)
+        Dim strResult As String = QBDate(dateValue)
 
         ' Builds "yyyy-MM-dd HH:mm:00": hours and minutes are padded to two digits and seconds are
         ' always 00, e.g. 9:05 gives "09:05:00" after the date.
-        If Hour(strDate) < 10 Then
-            strResult = strResult & " " & "0" & Hour(strDate)
+        If Hour(dateValue) < 10 Then
+            strResult = strResult & " " & "0" & Hour(dateValue)
         Else
-            strResult = strResult & " " & Hour(strDate)
+            strResult = strResult & " " & Hour(dateValue)
         End If
 
         strResult = strResult & ":"
 
-        If Minute(strDate) < 10 Then
-            strResult = strResult & ("0") & Minute(strDate)
+        If Minute(dateValue) < 10 Then
+            strResult = strResult & ("0") & Minute(dateValue)
         Else
-            strResult = strResult & Minute(strDate)
+            strResult = strResult & Minute(dateValue)
         End If
 
         strResult = strResult & ":00"
@@ -418,11 +418,11 @@ Partial Public Class Form1
 
     End Function
 
-    Private Function QBDate(ByVal strDate As Date) As String
+    Private Function QBDate(ByVal dateValue As Date) As String
         Dim d, m, y As String
-        y = strDate.Year
-        m = strDate.Month
-        d = strDate.Day
+        y = dateValue.Year
+        m = dateValue.Month
+        d = dateValue.Day
 
         ' Month and day are padded to two digits and the year is not, giving "yyyy-MM-dd".
         If Len(m) = 1 Then m = "0" & m
@@ -431,14 +431,14 @@ Partial Public Class Form1
         Return y & "-" & m & "-" & d
     End Function
 
-    Private Function QBDateTime(ByVal strDate As Date) As String
+    Private Function QBDateTime(ByVal dateValue As Date) As String
         Dim d, m, y, h, mi, s As String
-        y = strDate.Year
-        m = strDate.Month
-        d = strDate.Day
-        h = strDate.Hour
-        mi = strDate.Minute
-        s = strDate.Second
+        y = dateValue.Year
+        m = dateValue.Month
+        d = dateValue.Day
+        h = dateValue.Hour
+        mi = dateValue.Minute
+        s = dateValue.Second
 
         If Len(m) = 1 Then m = "0" & m
         If Len(d) = 1 Then d = "0" & d

@@ -147,10 +147,10 @@ Partial Public Class Form1
         sURL = web_server & "/ws2/synch/setClientSetting.html"
         Dim rtn As jsonResult
 
-        Dim sqlquery As String = "synckey=" & sync_key.Text & _
+        Dim postdata As String = "synckey=" & sync_key.Text & _
                                  "&nam=" & setting_name & _
                                  "&val=" & DateTimeToUnixTime(setting_date)
-        sResp = Post2GALDETEC(sURL, sqlquery)
+        sResp = Post2GALDETEC(sURL, postdata)
 
         Try
             rtn = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Module1.jsonResult)(sResp)

@@ -68,9 +68,9 @@ Module Module1
         End Property
     End Class
 
-    Public Function UnixToDateTime(ByVal strUnixTime As Double) As DateTime
+    Public Function UnixToDateTime(ByVal unixTime As Double) As DateTime
         Dim objDateTime As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, 0, DateTimeKind.Utc)
-        objDateTime = objDateTime.AddSeconds(strUnixTime)
+        objDateTime = objDateTime.AddSeconds(unixTime)
         objDateTime = objDateTime.ToLocalTime()
         Return objDateTime
     End Function
