@@ -4,34 +4,34 @@ Partial Public Class frmAccountCheck
     ''' <summary>
     ''' Shared so btnContinue_Click can show the setup text after the warning.
     ''' </summary>
-    Public Shared t1 As String
+    Public Shared setupText As String
 
     Private Sub frmAccountCheck_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        t1 = "In order to ensure that this instance of the Sync software is always bound to a "
-        t1 = t1 & "single QuickBooks company file, you must specify an existing QuickBooks "
-        t1 = t1 & "account that will not be deleted.  Each time this application loads or attempts "
-        t1 = t1 & "to synchronize with QuadeTo.com, it will verify that this account exists." & vbCrLf & vbCrLf
-        t1 = t1 & "We recommend using ""Accounts Payable"" or some account that will likely never be "
-        t1 = t1 & "deleted from the company file."
+        setupText = "In order to ensure that this instance of the Sync software is always bound to a "
+        setupText = setupText & "single QuickBooks company file, you must specify an existing QuickBooks "
+        setupText = setupText & "account that will not be deleted.  Each time this application loads or attempts "
+        setupText = setupText & "to synchronize with QuadeTo.com, it will verify that this account exists." & vbCrLf & vbCrLf
+        setupText = setupText & "We recommend using ""Accounts Payable"" or some account that will likely never be "
+        setupText = setupText & "deleted from the company file."
 
-        Dim t2 As String = "WARNING!!!!! " & vbCrLf & vbCrLf
-        t2 = t2 & "The QuickBooks file you are currently running does NOT appear to be the file "
-        t2 = t2 & "you have linked with your QuadeTo.com account. " & vbCrLf & vbCrLf
-        t2 = t2 & "We HIGHLY recommend that you DO NOT continue unless you are absolutely sure "
-        t2 = t2 & "that you are using the correct Company File." & vbCrLf & vbCrLf
-        t2 = t2 & "Using a different Company File than the original can cause your QuickBooks file to become "
-        t2 = t2 & "populated with another file's data." & vbCrLf & vbCrLf
-        t2 = t2 & "AT A MINIMUM - BACKUP YOUR QUICKBOOKS FILE FIRST!"
+        Dim warningText As String = "WARNING!!!!! " & vbCrLf & vbCrLf
+        warningText = warningText & "The QuickBooks file you are currently running does NOT appear to be the file "
+        warningText = warningText & "you have linked with your QuadeTo.com account. " & vbCrLf & vbCrLf
+        warningText = warningText & "We HIGHLY recommend that you DO NOT continue unless you are absolutely sure "
+        warningText = warningText & "that you are using the correct Company File." & vbCrLf & vbCrLf
+        warningText = warningText & "Using a different Company File than the original can cause your QuickBooks file to become "
+        warningText = warningText & "populated with another file's data." & vbCrLf & vbCrLf
+        warningText = warningText & "AT A MINIMUM - BACKUP YOUR QUICKBOOKS FILE FIRST!"
 
         ' When the flag is False, the setup text shows and loading starts. Otherwise the mismatch
         ' warning waits for Continue or Cancel.
         If Form1.flag_account_check = False Then
-            label1.Text = t1
+            label1.Text = setupText
             lblStatus.Visible = True
             pbar1.Visible = True
             Timer1.Enabled = True
         Else
-            label1.Text = t2
+            label1.Text = warningText
             btnCancel.Visible = True
             btnContinue.Visible = True
         End If
@@ -186,7 +186,7 @@ Partial Public Class frmAccountCheck
         btnCancel.Visible = False
         btnCancel2.Visible = True
         btnContinue.Visible = False
-        label1.Text = t1
+        label1.Text = setupText
         lblStatus.Visible = True
         pbar1.Visible = True
         Label2.Visible = True
