@@ -9,11 +9,11 @@ Partial Public Class Form1
     Private Sub btnSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSync.Click
         Call Check_Service_Status()
         If Test_Login(sync_key.Text) Then
-            ' The all-types path goes straight to SyncData, without the connection check or
-            ' Check_Params that a single type gets.
+            ' The all-types path goes straight to SyncData, which runs the connection check and
+            ' Check_Params itself.
             If sync_combo.SelectedItem = "All Data Types" Then
                 If txtAccountID.Text <> "42520597" Then 'skip before and after balance updates for account 42520597
-                    ' blnDoSyncUpdate carries this choice into SyncData.
+                    ' blnDoSyncUpdate carries this choice to Sync_Bal_Update.
                     blnDoSyncUpdate = True
                 Else
                     blnDoSyncUpdate = False
@@ -125,8 +125,8 @@ Partial Public Class Form1
         If btnSync.Enabled = False Then lblStatus2.Text = strMessage
         If logtoscreen = True Then
             ListBox1.Items.Insert(0, Now & " " & strMessage)
-            ' The sync runs on the UI thread, so the form is repainted here or the list would not
-            ' change until the run ends.
+            ' Start-up and some sync steps run on the UI thread, so the form is repainted here or
+            ' the list would not change until they end.
             Me.Refresh()
         End If
         If enable_logging = True Then SyncLogWriter.WriteLog(appDataPath, strMessage)

@@ -142,7 +142,7 @@ Partial Public Class Form1
         SplashScreen1.SetLabel2("Successful", 0, ThreadDelay)
     End Sub
     Function SetClientSyncSetting(ByVal setting_name As String, ByVal setting_date As Date) As Boolean
-        'Get one or more rows from the server database
+        'Store one client sync setting on the server
         Dim sql, sResp, sURL As String
         sURL = web_server & "/ws2/synch/setClientSetting.html"
         Dim rtn As jsonResult
@@ -548,10 +548,10 @@ Partial Public Class Form1
         Update_PayTerms()
         Update_TaxCodes()
         Update_Invoices()
-        ' Customer payments are sent through QBAP_Update directly with "sal". Update_Payments
-        ' below handles bill payments.
-        QBAP_Update("sal") 'Customer Payments
-        Update_Payments() 'Bill Payments
+        ' Sales receipts are sent through QBAP_Update directly with "sal". Update_Payments
+        ' below handles customer payments.
+        QBAP_Update("sal") 'Sales Receipts
+        Update_Payments() 'Customer Payments
         Update_CreditMemos()
         Update_Checks()
         Sync_Bal_Update()
