@@ -144,8 +144,7 @@ Public Class SyncTests
 
         Dim chk As XElement = Company().<CheckRet>.Single(Function(r) r.<RefNumber>.Value = "2046")
         Assert.Equal("75.00", chk.<Amount>.Value)
-        Dim row As Global.Portal.FeedbackRow = Account().Feedback.Single()
-        Assert.Equal({"601", chk.<TxnID>.Value, chk.<EditSequence>.Value}, row.Fields)
+        Assert.Equal({"601", chk.<TxnID>.Value, chk.<EditSequence>.Value}, Account().Feedback.Single().Fields)
         Assert.Empty(Account().Uploads)
     End Sub
 
