@@ -75,9 +75,9 @@ Partial Public Class MainWindow
     Private Delegate Sub setQBSyncStatusDelegate(status As String)
     Private Delegate Sub showPortalConnectBusyDelegate()
     Private Delegate Sub hidePortalConnectBusyDelegate()
-    Private Delegate Sub setVisBtnlDelegate(btn As Button, vis As Visibility)
+    Private Delegate Sub setVisBtnDelegate(btn As Button, vis As Visibility)
     Private Delegate Sub setEnabledBtnDelegate(btn As Button, enabled As Boolean)
-    Private Delegate Sub setVisPrglDelegate(prg As ProgressBar, vis As Visibility)
+    Private Delegate Sub setVisPrgDelegate(prg As ProgressBar, vis As Visibility)
     Private Delegate Sub setVisTextBlockDelegate(ctrl As TextBlock, vis As Visibility)
     Private Delegate Sub setVisLabelDelegate(ctrl As Label, vis As Visibility)
     Private Delegate Sub setCardBackgroundDelegate(card As Card, pending As Boolean)
@@ -139,9 +139,9 @@ Partial Public Class MainWindow
         setQBSyncStatusDeleg = AddressOf setQBSyncStatus
         showPortalConnectBusyDeleg = AddressOf showPortalConnectBusy
         hidePortalConnectBusyDeleg = AddressOf hidePortalConnectBusy
-        setVisBtnlHandler = AddressOf setVisBtn
+        setVisBtnHandler = AddressOf setVisBtn
         setEnabledBtnHandler = AddressOf setEnabledBtn
-        setVisPrglHandler = AddressOf setVisPrg
+        setVisPrgHandler = AddressOf setVisPrg
         setVisTextBlockHandler = AddressOf setVisTextBlock
         setCardBackgroundHandler = AddressOf setCardBackground
         SetPendingBadgesHandler = AddressOf SetPendingBadges
@@ -296,7 +296,7 @@ Partial Public Class MainWindow
 
     Public Sub setVisPrg(prg As ProgressBar, vis As Visibility)
         If Not Dispatcher.CheckAccess() Then
-            Dispatcher.Invoke(setVisPrglHandler, prg, vis)
+            Dispatcher.Invoke(setVisPrgHandler, prg, vis)
         Else
             prg.Visibility = vis
         End If
@@ -304,7 +304,7 @@ Partial Public Class MainWindow
 
     Public Sub setVisBtn(btn As Button, vis As Visibility)
         If Not Dispatcher.CheckAccess() Then
-            Dispatcher.Invoke(setVisBtnlHandler, btn, vis)
+            Dispatcher.Invoke(setVisBtnHandler, btn, vis)
         Else
             btn.Visibility = vis
         End If

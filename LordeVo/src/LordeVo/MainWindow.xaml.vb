@@ -125,9 +125,9 @@ Partial Public Class MainWindow : Inherits MetroWindow
     Private setQBSyncStatusDeleg As setQBSyncStatusDelegate
     Private showPortalConnectBusyDeleg As showPortalConnectBusyDelegate
     Private hidePortalConnectBusyDeleg As hidePortalConnectBusyDelegate
-    Private setVisBtnlHandler As setVisBtnlDelegate
+    Private setVisBtnHandler As setVisBtnDelegate
     Private setEnabledBtnHandler As setEnabledBtnDelegate
-    Private setVisPrglHandler As setVisPrglDelegate
+    Private setVisPrgHandler As setVisPrgDelegate
     Private setVisTextBlockHandler As setVisTextBlockDelegate
     Private setVisLabelHandler As setVisLabelDelegate
     Private setCardBackgroundHandler As setCardBackgroundDelegate
