@@ -98,23 +98,23 @@ Module syncTimes
     ''' back 3 months for "last_sync_del", data_months months for transactions, and 30 years
     ''' otherwise. For example, data_months = 24 starts transactions two years back.
     ''' </summary>
-    Private Sub checkSyncSettingName(settingName As String, settingNameReal As String, Optional isTransaction As Boolean = False)
+    Private Sub checkSyncSettingName(settingName As String, description As String, Optional isTransaction As Boolean = False)
         If Not last_sync.ContainsKey(settingName) Then
-            Dim ltwoyears As Date
+            Dim defaultLastSync As Date
             If settingName = "last_sync_del" Then
-                ltwoyears = DateAdd(DateInterval.Month, -3, Now)
+                defaultLastSync = DateAdd(DateInterval.Month, -3, Now)
             Else
                 If isTransaction Then
-                    ltwoyears = DateAdd(DateInterval.Month, -data_months, Now)
+                    defaultLastSync = DateAdd(DateInterval.Month, -data_months, Now)
                 Else
-                    ltwoyears = DateAdd(DateInterval.Year, -30, Now)
+                    defaultLastSync = DateAdd(DateInterval.Year, -30, Now)
                 End If
             End If
-            Dim syncTime As Integer = UnixTime(ltwoyears)
+            Dim syncTime As Integer = UnixTime(defaultLastSync)
             ' Added locally before the PUT, so the entry stays for this session even if
             ' setSyncTime fails, and this setting is not retried.
-            last_sync.Add(settingName, ltwoyears)
-            WriteLog("Setting " & settingNameReal & " last sync: " & ltwoyears, False)
+            last_sync.Add(settingName, defaultLastSync)
+            WriteLog("Setting " & description & " last sync: " & defaultLastSync, False)
             setSyncTime(settingName, syncTime)
         End If
     End Sub
