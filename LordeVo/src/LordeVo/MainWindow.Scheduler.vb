@@ -227,8 +227,6 @@ Partial Public Class MainWindow
         newSched.Add(newSyncSchedule)
 
         Dim syncSchedJson As String
-        Dim jsonObj As New Newtonsoft.Json.JsonSerializerSettings()
-        jsonObj.Converters.Add(New Newtonsoft.Json.Converters.StringEnumConverter())
         ' StringEnumConverter writes enum members by name, e.g. "intervals" and "minutes", not as
         ' numbers. The schedule is posted as a one-element list.
         syncSchedJson = JsonConvert.SerializeObject(newSched, Formatting.Indented,

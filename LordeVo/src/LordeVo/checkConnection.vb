@@ -490,8 +490,6 @@ Module checkConnection
     Private Sub updateJobMetricsSingle(ByVal dataType As String)
         Dim element As String
         element = capElement(dataType)
-        Dim convertFromString As New BrushConverter
-        Dim origProcInitBackground As Brush = convertFromString.ConvertFromString("#DBE5ED")
         Dim recdCount As Integer = CallByName(syncJob, dataType & "Count", CallType.Get)
         Dim delCount As Integer = CallByName(syncJob, dataType & "Del", CallType.Get)
         Dim addedCount As Integer = CallByName(syncJob, dataType & "Added", CallType.Get)

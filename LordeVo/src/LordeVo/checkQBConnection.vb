@@ -53,7 +53,6 @@ Module checkQBConnection
                 End If
             End With
 
-            Dim oRsList As QBFC14Lib.IResponseList = cMsgSetResp.ResponseList
             Dim oResp As QBFC14Lib.IResponse = cMsgSetResp.ResponseList.GetAt(0)
 
             Dim oHostRet As QBFC14Lib.IHostRet = oResp.Detail

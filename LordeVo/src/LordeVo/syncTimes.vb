@@ -80,8 +80,8 @@ Module syncTimes
                 dataStream.Write(byteArray, 0, byteArray.Length)
                 dataStream.Close()
             End Using
-            Using resp As WebResponse = request.GetResponse(), allTimesStream As New StreamReader(resp.GetResponseStream())
-                Dim allTimesResults = allTimesStream.ReadToEnd()
+            Using resp As WebResponse = request.GetResponse(), reader As New StreamReader(resp.GetResponseStream())
+                reader.ReadToEnd()
             End Using
             request = Nothing
         Catch ex As Exception
