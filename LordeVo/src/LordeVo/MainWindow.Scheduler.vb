@@ -59,8 +59,7 @@ Partial Public Class MainWindow
 
     Private Sub btnUpdateVersion_Click(sender As Object, e As RoutedEventArgs) Handles btnUpdateVersion.Click
         ' Process.Start on a URL opens it with the default browser.
-        Dim strFile As String = "https://downloads.example/installers/" & syncMain.qbSyncInstallerFile
-        Process.Start(strFile)
+        Process.Start("https://downloads.example/installers/" & syncMain.qbSyncInstallerFile)
     End Sub
 
     ''' <summary>
