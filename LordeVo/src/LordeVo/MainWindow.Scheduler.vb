@@ -213,9 +213,9 @@ Partial Public Class MainWindow
                     ' The masked box shows "_" for unfilled positions. A partly typed "1_:30" or
                     ' an empty slot is skipped, so only complete times are sent, five at most.
                     If InStr(getTextBoxValue("time" & i.ToString), "_") = 0 Then
-                        Dim ntT As New SpecificTimeShedule()
-                        ntT.scheduledTime = getTextBoxValue("time" & i.ToString)
-                        .specificTimes.Add(ntT)
+                        Dim newTime As New SpecificTimeShedule()
+                        newTime.scheduledTime = getTextBoxValue("time" & i.ToString)
+                        .specificTimes.Add(newTime)
                     End If
                 Next
             End With
