@@ -24,7 +24,7 @@ Partial Public Class MainWindow : Inherits MetroWindow
     ''' the connectivity checks belongs on a worker thread, not in the Tick itself.
     ''' </summary>
     Dim WithEvents timer1 As DispatcherTimer
-    Dim WithEvents pingTimer As DispatcherTimer        'checks connectivity to QB and Web Portal
+    Dim WithEvents pingTimer As DispatcherTimer        'checks connectivity to the Web Portal
     Dim WithEvents qbTimer As DispatcherTimer
     Friend WithEvents autoSyncTimer As DispatcherTimer    'triggers timed syncs
     Friend WithEvents autoSyncCountdownTimer As DispatcherTimer

@@ -7,7 +7,7 @@ Module checkQBConnection
     ''' Tests connection to QuickBooks Desktop and retrieves supported QBXML version
     ''' Updates UI connection status indicators and logs connection results
     ''' </summary>
-    ''' <param name="silent">Whether to suppress success messages in logs</param>
+    ''' <param name="silent">Whether to keep its messages out of the window's live log (the log file gets them either way)</param>
     ''' <returns>True if connection successful, False if failed</returns>
     Function CheckQuickBooksConnection(Optional silent As Boolean = True)
         Dim retMsg As String = ""
