@@ -109,7 +109,7 @@ Partial Public Class MainWindow
             Case "tax" : tax_sync.sync_tax_codes()
             Case "inv" : invoice_sync.sync_invoices(blnSecondarySync, blnIsFinalElement)
             Case "sal" : sales_receipt_sync.sync_sales_receipts()
-            Case "ord" : ordes_order_sync.sync_sales_orders()
+            Case "ord" : sales_order_sync.sync_sales_orders()
             Case "pay" : payment_sync.sync_payments(blnSecondarySync, blnIsFinalElement)
             Case "crd" : credit_memo_sync.sync_credit_memos()
             Case "bil" : bill_sync.sync_bills(blnSecondarySync, blnIsFinalElement)

@@ -7,7 +7,7 @@ Imports System.Windows
 Imports System.Windows.Media
 
 Namespace LordeVo
-Module ordes_order_sync
+Module sales_order_sync
     ''' <summary>
     ''' Pulls sales orders changed since the last sync and sales orders deleted since then in one
     ''' request set. It converts the whole response to JSON and posts it as a single upload.
