@@ -111,7 +111,7 @@ Module item_sync2
                 ' ASCII counts one byte per character, and Math.Round rounds halves to even. 3,584
                 ' characters gives 3.5, which rounds to 4 KB. 2,560 gives 2.5, which rounds to 2
                 ' KB.
-                intDataSize = CDbl(Math.Round(Encoding.ASCII.GetByteCount(strResponseJSON) / 1024, 0))
+                intDataSize = Math.Round(Encoding.ASCII.GetByteCount(strResponseJSON) / 1024, 0)
 
                 WriteLog("Serialized " & mItemSet & " item records, " & intDataSize & " kilobytes.", False)
 

@@ -154,7 +154,7 @@ Module journal_sync
                 If modCount > 0 Then
                     ' Size is computed only when modified entries exist. A deletes-only upload
                     ' sends dataSize=0.
-                    intDataSize = CDbl(Math.Round(Encoding.ASCII.GetByteCount(strResponseJSON) / 1024, 0))
+                    intDataSize = Math.Round(Encoding.ASCII.GetByteCount(strResponseJSON) / 1024, 0)
                     WriteLog("Serialized " & modCount & " journal records, " & intDataSize & " kilobytes.", False)
                 Else
                     WriteLog("Serialized " & delCount & " deleted records.", False)
