@@ -136,11 +136,10 @@ Public NotInheritable Class ItemSync
                 Dim strUploadProcessTitle As String = "Uploading deletes..."
                 syncMain.mainWin.setMDIconAttr(syncMain.mainWin.itmProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
                 syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, strUploadProcessTitle, Brushes.Gray)
-                Dim strAPI_PostData As String = JSONData
                 ' Deletes are posted straight away with isDeletes=true, not through the local
                 ' queue. If this upload fails, the method returns before changed items are read.
                 Dim strAPI_Url As String = syncMain.syncAPIEndpoint & "qbItems/" & "batch?jobId=" & syncMain.syncJob.jobId & "&isSingle=" & syncMain.singleSync & "&dataSize=" & dataValueKB & "&lastSync=" & intCurUnixTime & "&recordCount=" & intRecCountDeletes & "&isDeletes=true"
-                Dim postItems = syncMain.uploadData(strAPI_Url, strAPI_PostData, "Items")
+                Dim postItems = syncMain.uploadData(strAPI_Url, JSONData, "Items")
                 If postItems.success = False Then
                     syncMain.mainWin.setMDIconAttr(syncMain.mainWin.itmProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
                     syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, postItems.httpStatusResult, Brushes.Red)
@@ -310,7 +309,6 @@ Public NotInheritable Class ItemSync
             Dim strUploadProcessTitle As String = "Uploading data..."
             syncMain.mainWin.setMDIconAttr(syncMain.mainWin.itmProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, strUploadProcessTitle, Brushes.Gray)
-            Dim strAPI_PostData As String = JSONData
             Dim strAPI_Url As String = syncMain.syncAPIEndpoint & "qbItems/" & "batch?jobId=" & syncMain.syncJob.jobId & "&lastSync=" & intCurUnixTime & "&isSingle=" & syncMain.singleSync
             Dim postItems = syncMain.uploadDataFromLocalQueue(syncMain.syncJob.jobId, strAPI_Url, elementName, (intRecCount - intRecCountDeletes) & " " & syncMain.dataElements(elementName).descriptionPlural)
             If postItems.success = False Then

@@ -181,12 +181,11 @@ Public NotInheritable Class VendorSync
             syncMain.newSyncStarted = False
             syncMain.mainWin.setMDIconAttr(syncMain.mainWin.venProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudCheckOutline, Brushes.Green, Visibility.Visible)
             syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.venProcStatusText, Visibility.Visible, sendMsg, Brushes.Gray)
-            Dim postData As String = data_JSON
             ' lastSync carries thisSync so the portal knows where this window ended. The local
             ' sync time is not advanced on this path. Booleans are concatenated as "True" or
             ' "False".
             Dim postEndpoint As String = syncMain.syncAPIEndpoint & "qbVendors" & "?jobId=" & syncMain.syncJob.jobId & "&isSingle=" & syncMain.singleSync & "&dataSize=" & data_JSON_Size & "&lastSync=" & thisSync & "&recordCount=" & recordActive_Count & "&delCount=" & recordDeleted_Count
-            Dim uploadResult As Galdetec.Data.App.PostResult = syncMain.uploadData(postEndpoint, postData, syncMain.dataElements.Item(elementName).descriptionPlural)
+            Dim uploadResult As Galdetec.Data.App.PostResult = syncMain.uploadData(postEndpoint, data_JSON, syncMain.dataElements.Item(elementName).descriptionPlural)
 
             If uploadResult.success = False Then
                 syncMain.mainWin.setMDIconAttr(syncMain.mainWin.venProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudCheckOutline, Brushes.Blue, Visibility.Hidden)

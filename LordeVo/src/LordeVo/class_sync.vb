@@ -143,12 +143,11 @@ Module class_sync
             newSyncStarted = False
             mainWin.setMDIconAttr(mainWin.clsProcIcon, PackIconKind.ArrowUpBoldCircleOutline, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.clsProcStatusText, Visibility.Visible, msgTxt, Brushes.Gray)
-            Dim post_data = dataString
             ' The Boolean concatenates as "True" or "False". lastSync carries the pre-query stamp
             ' to the server instead of saving it locally.
             Dim post_endpoint = syncAPIEndpoint & "qbClasses?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & syncDateTime & "&recordCount=" & cClsCnt & "&delCount=" & cDelCnt
             Dim result As Galdetec.Data.App.PostResult
-            result = uploadData(post_endpoint, post_data, "Classes")
+            result = uploadData(post_endpoint, dataString, "Classes")
             ' The local sync time is not advanced here, so the next run queries the same window
             ' again.
             If result.success = False Then

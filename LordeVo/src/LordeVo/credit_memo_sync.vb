@@ -157,10 +157,9 @@ Module credit_memo_sync
             newSyncStarted = False
             mainWin.setMDIconAttr(mainWin.crdProcIcon, PackIconKind.ArrowUpBoldCircleOutline, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.crdProcStatusText, Visibility.Visible, msgTxt, Brushes.Gray)
-            Dim post_data = dataString
             Dim post_endpoint = syncAPIEndpoint & "qbCreditMemos?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & syncDateTime & "&recordCount=" & cInvCnt & "&delCount=" & cDelCnt
             Dim result As Galdetec.Data.App.PostResult
-            result = uploadData(post_endpoint, post_data, "Credit Memos")
+            result = uploadData(post_endpoint, dataString, "Credit Memos")
             ' On failure the sync time is not saved, so the same range is requested again next
             ' run.
             If result.success = False Then

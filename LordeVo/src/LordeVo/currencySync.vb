@@ -99,7 +99,6 @@ Public NotInheritable Class currencySync
 
         If rtnSyncCnt > 0 Then
             WriteLog("Uploading currency list data...", False)
-            Dim post_data = dataString
             ' The batch endpoint gets no job id, counts or sync stamp, so this upload is not tied
             ' to a sync job.
             Dim post_endpoint = syncAPIEndpoint & "qbCurrencies/batch"

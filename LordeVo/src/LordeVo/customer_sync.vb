@@ -161,11 +161,10 @@ Module customer_sync
                 mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, statusText2, Brushes.Gray)
 
-                Dim jsonContentToUpload = jsonContent
                 ' Deletes go to the same endpoint as changes and are told apart only by
                 ' isDeletes=true.
                 Dim url = syncAPIEndpoint & "qbCustomers?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & unixTimeNow & "&recordCount=" & recordCount & "&isDeletes=true"
-                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContentToUpload, "Customers")
+                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContent, "Customers")
                 If uploadResults.success = False Then
                     mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Blue, Visibility.Hidden)
                     mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, uploadResults.httpStatusResult, Brushes.Red)
@@ -286,11 +285,10 @@ Module customer_sync
             mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, statusText2, Brushes.Gray)
 
-            Dim jsonContentToUpload = jsonContent
             ' Each page is uploaded as soon as it is read. A failed upload stops the run, so later
             ' pages are not fetched.
             Dim url = syncAPIEndpoint & "qbCustomers?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & unixTimeNow & "&recordCount=" & custRecordCount & "&isDeletes=false"
-            Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContentToUpload, "Customers")
+            Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContent, "Customers")
             If uploadResults.success = False Then
                 mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Blue, Visibility.Hidden)
                 mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, uploadResults.httpStatusResult, Brushes.Red)
@@ -388,9 +386,8 @@ Module customer_sync
                 mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, statusText2, Brushes.Gray)
 
-                Dim jsonContentToUpload = jsonContent
                 Dim url = syncAPIEndpoint & "qbCustomers?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & unixTimeNow & "&recordCount=" & custRecordCount & "&isDeletes=false"
-                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContentToUpload, "Customers")
+                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContent, "Customers")
                 If uploadResults.success = False Then
                     mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Blue, Visibility.Hidden)
                     mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, uploadResults.httpStatusResult, Brushes.Red)
@@ -954,9 +951,8 @@ Module customer_sync
                 mainWin.setMDIconAttr(mainWin.cusProcIcon, MaterialDesignThemes.Wpf.PackIconKind.TransitConnectionVariant, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.cusProcStatusText, Visibility.Visible, statusText2, Brushes.Gray)
 
-                Dim jsonContentToUpload = strResults
                 Dim url As String = syncAPIEndpoint & "SyncBalanceUpdate?jobId=" & syncJob.jobId & "&dataSize=" & jsonSizeKB
-                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, jsonContentToUpload, "Balance Updates")
+                Dim uploadResults As Galdetec.Data.App.PostResult = uploadData(url, strResults, "Balance Updates")
                 ' A failed balance upload is only shown and logged. The method still resets the
                 ' display and turns the ping timer back on below.
                 If uploadResults.success = False Then

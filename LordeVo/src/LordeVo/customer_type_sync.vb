@@ -200,10 +200,9 @@ Module customer_type_sync
             mainWin.setTextBlockAttr(mainWin.ctpProcStatusText, Visibility.Visible, UploadDataMsg, Brushes.Gray)
 
             'push changes to API with json just serialized
-            Dim postdata = json
             ' Every count and the sync time go in the query string. The body holds only the JSON.
             Dim posturl As String = syncAPIEndpoint & "qbCustomerTypes" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & datasize & "&lastSync=" & last_sync_unix & "&recordCount=" & recCount & "&delCount=" & delCount
-            Dim response2 As PostResult = uploadData(posturl, postdata, "Accounts")
+            Dim response2 As PostResult = uploadData(posturl, json, "Accounts")
 
             ' A failed upload leaves the sync time unchanged, so the same changes are fetched
             ' again next run.

@@ -205,12 +205,10 @@ Module employee_sync
             mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.empProcStatusText, Visibility.Visible, uploadMsgText, Brushes.Gray)
 
-            Dim uploadJson As String = jsonData
-
             ' lastSync is the time taken before the query, so anything modified during this run is
             ' picked up next time.
             Dim apiEndpoint As String = syncAPIEndpoint + "qbEmployees?jobId=" + syncJob.jobId + "&isSingle=" + singleSync.ToString() + "&dataSize=" + dataSize.ToString() + "&lastSync=" + unixnow.ToString() + "&recordCount=" + dataCount.ToString() + "&delCount=" + delCount.ToString()
-            Dim uploadResponse = uploadData(apiEndpoint, uploadJson, "Employees")
+            Dim uploadResponse = uploadData(apiEndpoint, jsonData, "Employees")
 
             If uploadResponse.success = False Then
                 mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)

@@ -172,7 +172,6 @@ Module invoice_sync
                 mainWin.setTextBlockAttr(mainWin.invProcStatusText, Visibility.Visible, qbpMsg, Brushes.Gray)
                 ' Deletes are posted directly from this response, not through the local queue used
                 ' for changed invoices.
-                Dim currentJson As String = serialized_json
                 Dim uploadEndpoint As String = syncAPIEndpoint & "qbInvoices?jobId=" & syncJob.jobId _
                     & "&isSingle=" & singleSync _
                     & "&dataSize=" & serialized_record_ids _
@@ -182,7 +181,7 @@ Module invoice_sync
 
                 ' A failed delete upload stops the whole sync before any changed invoices are
                 ' read.
-                Dim delResponse As PostResult = uploadData(uploadEndpoint, currentJson, "Invoices")
+                Dim delResponse As PostResult = uploadData(uploadEndpoint, serialized_json, "Invoices")
 
                 If delResponse.success = False Then
                     mainWin.setMDIconAttr(mainWin.invProcIcon, MaterialDesignThemes.Wpf.PackIconKind.FileUploadOutline, Brushes.Blue, Visibility.Hidden)
@@ -222,8 +221,7 @@ Module invoice_sync
 
         Try
             stat_resp = SessionManager.DoRequests(requestMsgSet)
-            Dim stat_resp1 As IResponse = stat_resp.ResponseList.GetAt(0)
-            Dim statusResp As IResponse = stat_resp1
+            Dim statusResp As IResponse = stat_resp.ResponseList.GetAt(0)
             If (statusResp.StatusCode <> 0 And statusResp.StatusSeverity = "Error") Or statusResp.StatusCode = 500 Then
                 WriteLog("Error: " & statusResp.StatusMessage)
             Else
@@ -270,10 +268,9 @@ Module invoice_sync
 
         Try
             response = SessionManager.DoRequests(requestMsgSet)
-            Dim respI As IResponse = response.ResponseList.GetAt(0)
+            Dim qb_resp As IResponse = response.ResponseList.GetAt(0)
             Dim resp As IInvoiceRetList
 
-            Dim qb_resp As IResponse = respI
             If (qb_resp.StatusCode <> 0 And qb_resp.StatusSeverity = "Error") Or qb_resp.StatusCode = 500 Then
                 WriteLog("Error: " & qb_resp.StatusMessage)
                 run_query = False
@@ -298,7 +295,7 @@ Module invoice_sync
             End If
 
             responseXML = response.ToXMLString()
-            resp = respI.Detail
+            resp = qb_resp.Detail
 
             Try
                 inv_count = resp.Count
@@ -371,10 +368,9 @@ Module invoice_sync
                 response = SessionManager.DoRequests(requestMsgSet)
 
                 'This is the response if it's just a query request.  No updates were done.
-                Dim respI As IResponse = response.ResponseList.GetAt(0)
+                Dim qb_resp As IResponse = response.ResponseList.GetAt(0)
                 Dim resp As IInvoiceRetList
 
-                Dim qb_resp As IResponse = respI
                 If (qb_resp.StatusCode <> 0 And qb_resp.StatusSeverity = "Error") Or qb_resp.StatusCode = 500 Then
                     WriteLog("Error: " & qb_resp.StatusMessage)
                     run_query = False
@@ -397,7 +393,7 @@ Module invoice_sync
                 End If
 
                 responseXML = response.ToXMLString()
-                resp = respI.Detail
+                resp = qb_resp.Detail
 
                 inv_count = 0
                 Try
@@ -465,7 +461,6 @@ Module invoice_sync
             Dim qbpMsg As String = "Uploading data..."
             mainWin.setMDIconAttr(mainWin.invProcIcon, MaterialDesignThemes.Wpf.PackIconKind.FileUploadOutline, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.invProcStatusText, Visibility.Visible, qbpMsg, Brushes.Gray)
-            Dim currentJson As String = serialized_json
             Dim uploadEndpoint As String = syncAPIEndpoint & "qbInvoices?jobId=" & syncJob.jobId _
                     & "&lastSync=" & syncThruUnixTime _
                     & "&isSingle=" & singleSync

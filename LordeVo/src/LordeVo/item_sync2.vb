@@ -150,11 +150,10 @@ Module item_sync2
             mainWin.setMDIconAttr(mainWin.itmProcIcon, PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.itmProcStatusText, Visibility.Visible, strImportStatus, Brushes.Gray)
 
-            Dim postData As String = strResponseJSON
             ' singleSync renders as True or False. delCount is always 0 for items.
             Dim strPostURL As String = syncAPIEndpoint & "qbItems?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & intDataSize &
                 "&lastSync=" & nowDate & "&recordCount=" & mItemSet & "&delCount=" & delCount
-            Dim objResult As Galdetec.Data.App.PostResult = uploadData(strPostURL, postData, "Items")
+            Dim objResult As Galdetec.Data.App.PostResult = uploadData(strPostURL, strResponseJSON, "Items")
 
             ' On failure the sync time is not advanced here, so the next run fetches the same
             ' window again.

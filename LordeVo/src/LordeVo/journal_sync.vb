@@ -207,12 +207,10 @@ Module journal_sync
             mainWin.setMDIconAttr(mainWin.jrnProcIcon, PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.jrnProcStatusText, Visibility.Visible, strImportStatus, Brushes.Gray)
 
-            Dim postData As String = strResponseJSON
-
             ' recordCount carries only modified entries. Deletions go separately in delCount.
             Dim strPostURL As String = syncAPIEndpoint & "qbJournalEntries?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & intDataSize &
                 "&lastSync=" & nowDate & "&recordCount=" & modCount & "&delCount=" & delCount
-            Dim objResult As Galdetec.Data.App.PostResult = uploadData(strPostURL, postData, "Journal Entries")
+            Dim objResult As Galdetec.Data.App.PostResult = uploadData(strPostURL, strResponseJSON, "Journal Entries")
 
             ' On failure the sync time is not advanced here, so the same window is fetched again
             ' next run.

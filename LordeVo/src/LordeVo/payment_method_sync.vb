@@ -203,9 +203,8 @@ Module payment_method_sync
             mainWin.setMDIconAttr(mainWin.pmdProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUploadOutline, Brushes.Green, System.Windows.Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.pmdProcStatusText, Visibility.Visible, progBarStatus, Brushes.Gray)
 
-            Dim strBody As String = strJsonString
             Dim strAPIAction As String = syncAPIEndpoint & "qbPaymentMethods?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & intDataSize & "&lastSync=" & syncEndTime & "&recordCount=" & numPmd & "&delCount=" & numDelPmd
-            Dim uploadResult As Galdetec.Data.App.PostResult = uploadData(strAPIAction, strBody, "Payment Methods")
+            Dim uploadResult As Galdetec.Data.App.PostResult = uploadData(strAPIAction, strJsonString, "Payment Methods")
 
             'Check if upload is successful
             If uploadResult.success = False Then

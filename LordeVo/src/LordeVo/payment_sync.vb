@@ -165,12 +165,11 @@ Module payment_sync
                 uploadMessage = "Uploading deletes..."
                 mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
-                Dim json_string As String = serialized_string
                 ' Deletes are uploaded on their own, flagged isDeletes=true, before any modified
                 ' records are queried.
                 Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & deletedCount & "&isDeletes=true"
 
-                Dim ret As Galdetec.Data.App.PostResult = uploadData(url, json_string, dataElements(elementName).descriptionPlural)
+                Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, dataElements(elementName).descriptionPlural)
                 If ret.success = False Then
                     mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
                     mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, ret.httpStatusResult, Brushes.Red)
@@ -272,10 +271,9 @@ Module payment_sync
             uploadMessage = "Uploading data..."
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
-            Dim json_string As String = serialized_string
             Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
 
-            Dim ret As Galdetec.Data.App.PostResult = uploadData(url, json_string, dataElements(elementName).descriptionPlural)
+            Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, dataElements(elementName).descriptionPlural)
             If ret.success = False Then
                 mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, ret.httpStatusResult, Brushes.Red)
@@ -361,10 +359,9 @@ Module payment_sync
                 uploadMessage = "Uploading data..."
                 mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
-                Dim json_string As String = serialized_string
                 Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
 
-                Dim ret As Galdetec.Data.App.PostResult = uploadData(url, json_string, detailCount & dataElements(elementName).descriptionPlural)
+                Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, detailCount & dataElements(elementName).descriptionPlural)
                 If ret.success = False Then
                     mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
                     mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, ret.httpStatusResult, Brushes.Red)

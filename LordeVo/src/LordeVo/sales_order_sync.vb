@@ -215,13 +215,12 @@ Module sales_order_sync
             mainWin.setTextBlockAttr(mainWin.ordProcStatusText, Visibility.Visible, iconTip, Brushes.Gray)
 
 
-            Dim JSON_TEXT As String = strJson
             ' lastSync passes newSyncTime to the service. On this path the time is not saved
             ' locally.
             Dim App_Endpoint = syncAPIEndpoint & "qbSalesOrders?" & "jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & newSyncTime & "&recordCount=" & iRecordCount & "&delCount=" & iDelCount
 
             Dim result As PostResult
-            result = uploadData(App_Endpoint, JSON_TEXT, "Sales Orders")
+            result = uploadData(App_Endpoint, strJson, "Sales Orders")
 
             If Not result.success Then
                 mainWin.setMDIconAttr(mainWin.ordProcIcon, MaterialDesignThemes.Wpf.PackIconKind.Upload, Brushes.Blue, Visibility.Hidden)

@@ -208,12 +208,11 @@ Module sales_receipt_sync
             mainWin.setTextBlockAttr(mainWin.salProcStatusText, Visibility.Visible, iconTip, Brushes.Gray)
 
 
-            Dim JSON_TEXT As String = strJson
             ' The service receives newSyncTime as lastSync. It is not stored locally on this path.
             Dim App_Endpoint = syncAPIEndpoint & "qbSalesReceipts?" & "jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & newSyncTime & "&recordCount=" & iRecordCount & "&delCount=" & iDelCount
 
             Dim result As PostResult
-            result = uploadData(App_Endpoint, JSON_TEXT, "Sales Receipts")
+            result = uploadData(App_Endpoint, strJson, "Sales Receipts")
 
             If Not result.success Then
                 mainWin.setMDIconAttr(mainWin.salProcIcon, MaterialDesignThemes.Wpf.PackIconKind.Upload, Brushes.Blue, Visibility.Hidden)

@@ -154,9 +154,7 @@ Module tax_sync
                 ' The full response XML is converted, so the JSON carries both result lists and
                 ' their status attributes.
                 doc.LoadXml(resp_buffer)
-                Dim jsonText As String = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
-
-                resp_buffer = jsonText
+                resp_buffer = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
                 If countOfSalesReps > 0 Then
                     ' Size in KB of the JSON as ASCII bytes; Math.Round rounds halves to even,
                     ' e.g. 2,560 bytes gives 2 and 3,584 gives 4. Delete-only batches skip this
@@ -212,12 +210,11 @@ Module tax_sync
             mainWin.setMDIconAttr(mainWin.taxProcIcon, PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.taxProcStatusText, Visibility.Visible, sb_job_string, Brushes.Gray)
 
-            Dim postData = resp_buffer
             ' singleSync is concatenated as "True" or "False"; lastSync carries the Unix time read
             ' before the query.
             Dim syncUrl As String = syncAPIEndpoint & "qbSalesTaxCodes" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfSalesReps & "&delCount=" & countOfSalesRepsDel
 
-            Dim jsonResp = uploadData(syncUrl, postData, "Tax Codes")
+            Dim jsonResp = uploadData(syncUrl, resp_buffer, "Tax Codes")
 
             If jsonResp.success = False Then
 

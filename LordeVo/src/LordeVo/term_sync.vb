@@ -142,9 +142,7 @@ Module term_sync
 
                 ' Converts the entire response, both lists and status attributes, into JSON.
                 doc.LoadXml(resp_buffer)
-                Dim jsonText As String = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
-
-                resp_buffer = jsonText
+                resp_buffer = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
                 If countOfSalesReps > 0 Then
                     ' Rounded ASCII size in KB, halves to even, e.g. 1,536 bytes gives 2. Only set
                     ' when changed terms exist, so delete-only uploads send dataSize=0.
@@ -200,10 +198,9 @@ Module term_sync
             mainWin.setMDIconAttr(mainWin.trmProcIcon, PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.trmProcStatusText, Visibility.Visible, sb_job_string, Brushes.Gray)
 
-            Dim postData = resp_buffer
             Dim syncUrl As String = syncAPIEndpoint & "qbTerms" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfSalesReps & "&delCount=" & countOfSalesRepsDel
 
-            Dim jsonResp = uploadData(syncUrl, postData, "Payment Terms")
+            Dim jsonResp = uploadData(syncUrl, resp_buffer, "Payment Terms")
 
             ' A failed upload shows the HTTP status in red and logs the errors; the sync time
             ' stays unchanged.
