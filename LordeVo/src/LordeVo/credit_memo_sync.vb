@@ -71,9 +71,9 @@ Module credit_memo_sync
         Dim cRespList As QBFC14Lib.IResponse
         Dim cQBXML As String
         Dim rtnSyncCnt As Integer = 0
-        Dim cInvCnt As Integer = 0
+        Dim cCrdCnt As Integer = 0
         Dim cDelCnt As Integer = 0
-        Dim cInvList As QBFC14Lib.ICreditMemoRetList
+        Dim cCrdList As QBFC14Lib.ICreditMemoRetList
         Dim cDelList As QBFC14Lib.ITxnDeletedRetList
         Dim dataString As String = ""
         Dim dataSize As Integer = 0
@@ -94,11 +94,11 @@ Module credit_memo_sync
             End If
             cQBXML = cMsgSetResp.ToXMLString()
             cRespList = cMsgSetResp.ResponseList.GetAt(0)
-            cInvList = cRespList.Detail
+            cCrdList = cRespList.Detail
 
             Try
                 ' Detail is Nothing when nothing matched, so the count stays 0.
-                cInvCnt = cInvList.Count
+                cCrdCnt = cCrdList.Count
             Catch ex As Exception
             End Try
 
@@ -110,17 +110,17 @@ Module credit_memo_sync
             Catch ex As Exception
             End Try
 
-            rtnSyncCnt = cInvCnt + cDelCnt
+            rtnSyncCnt = cCrdCnt + cDelCnt
 
             If rtnSyncCnt > 0 Then
                 Dim doc As New System.Xml.XmlDocument()
                 doc.LoadXml(cQBXML)
                 dataString = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
-                If cInvCnt > 0 Then
+                If cCrdCnt > 0 Then
                     ' ASCII byte count over 1024 with banker's rounding: 1,536 bytes gives 2, and
                     ' 2,560 gives 2.
                     dataSize = Math.Round(Text.Encoding.ASCII.GetByteCount(dataString) / 1024, 0)
-                    WriteLog("Serialized " & cInvCnt & " credit memo records, " & dataSize & " kilobytes.", False)
+                    WriteLog("Serialized " & cCrdCnt & " credit memo records, " & dataSize & " kilobytes.", False)
                 Else
                     WriteLog("Serialized " & cDelCnt & " deleted records.", False)
                 End If
@@ -142,7 +142,7 @@ Module credit_memo_sync
         If rtnSyncCnt > 0 Then
             Dim msgTxt As String
             Dim newVis As Visibility
-            If cInvCnt > 0 Then
+            If cCrdCnt > 0 Then
                 msgTxt = "Uploading data..."
                 newVis = Visibility.Visible
             Else
@@ -150,14 +150,14 @@ Module credit_memo_sync
                 newVis = Visibility.Hidden
             End If
             syncJobTotRecords += rtnSyncCnt
-            mainWin.setQBPendingBadge(mainWin.badgeCrdMods, newVis, cInvCnt)
+            mainWin.setQBPendingBadge(mainWin.badgeCrdMods, newVis, cCrdCnt)
             ' A job is created per entity only in single-sync mode. Otherwise the caller's syncJob
             ' is used.
             If singleSync Then syncJob = getNewSync("crd")
             newSyncStarted = False
             mainWin.setMDIconAttr(mainWin.crdProcIcon, PackIconKind.ArrowUpBoldCircleOutline, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.crdProcStatusText, Visibility.Visible, msgTxt, Brushes.Gray)
-            Dim post_endpoint = syncAPIEndpoint & "qbCreditMemos?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & syncDateTime & "&recordCount=" & cInvCnt & "&delCount=" & cDelCnt
+            Dim post_endpoint = syncAPIEndpoint & "qbCreditMemos?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & dataSize & "&lastSync=" & syncDateTime & "&recordCount=" & cCrdCnt & "&delCount=" & cDelCnt
             Dim result As Galdetec.Data.App.PostResult
             result = uploadData(post_endpoint, dataString, "Credit Memos")
             ' On failure the sync time is not saved, so the same range is requested again next
@@ -171,7 +171,7 @@ Module credit_memo_sync
                     startJobProcessing(syncJob.jobId)
                 End If
                 mainWin.setCardBackground(mainWin.cardCrd, True)
-                mainWin.setQBPendingBadge(mainWin.badgeCrdMods, Visibility.Visible, cInvCnt)
+                mainWin.setQBPendingBadge(mainWin.badgeCrdMods, Visibility.Visible, cCrdCnt)
                 mainWin.setMDIconAttr(mainWin.crdProcIcon, PackIconKind.CloudCheck, Brushes.DarkGreen, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.crdProcStatusText, Visibility.Visible, "Sync Job Pending...", Brushes.Red)
             End If
@@ -185,7 +185,7 @@ Module credit_memo_sync
                 If blnAutoSyncEnabled And Not mainWin.autoSyncTimer.IsEnabled Then mainWin.resetAutoSync()
                 mainWin.setTextBlockAttr(mainWin.txtNextSync, Visibility.Hidden, "Sync In Progress", Brushes.Red)
             Else
-                mainWin.setQBPendingBadge(mainWin.badgeCrdMods, Visibility.Hidden, cInvCnt)
+                mainWin.setQBPendingBadge(mainWin.badgeCrdMods, Visibility.Hidden, cCrdCnt)
                 mainWin.setMDIconAttr(mainWin.crdProcIcon, PackIconKind.ArrowUpBoldCircleOutline, Brushes.Blue, Visibility.Hidden)
                 mainWin.setTextBlockAttr(mainWin.crdProcStatusText, Visibility.Visible, "", Brushes.Red)
                 mainWin.setVisPrg(mainWin.crdPrg, Visibility.Hidden)

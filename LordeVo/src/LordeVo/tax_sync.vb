@@ -96,8 +96,8 @@ Module tax_sync
 
         '-----
         Dim countOfTaxAjusted As Integer = 0
-        Dim countOfSalesReps As Integer = 0
-        Dim countOfSalesRepsDel As Integer = 0
+        Dim countOfChangedTaxCodes As Integer = 0
+        Dim countOfDeletedTaxCodes As Integer = 0
 
         Dim resp_buffer As String = ""
         Dim resp_size_kb As Integer = 0
@@ -132,20 +132,20 @@ Module tax_sync
             ' When Detail is Nothing, Count throws and the empty Catch leaves the count at 0, so
             ' an empty result is treated as no records rather than an error.
             Try
-                countOfSalesReps = data_list.Count
+                countOfChangedTaxCodes = data_list.Count
             Catch ex As Exception
             End Try
 
             response = responseMsgSet.ResponseList.GetAt(1)
             del_list = CType(response.Detail, IListDeletedRetList)
             Try
-                countOfSalesRepsDel = del_list.Count
+                countOfDeletedTaxCodes = del_list.Count
             Catch ex As Exception
             End Try
 
             ' Changed plus deleted records; any non-zero total leads to an upload instead of
             ' saving the sync time.
-            countOfTaxAjusted = countOfSalesReps + countOfSalesRepsDel
+            countOfTaxAjusted = countOfChangedTaxCodes + countOfDeletedTaxCodes
 
             If countOfTaxAjusted > 0 Then
                 'some records to sync
@@ -155,14 +155,14 @@ Module tax_sync
                 ' their status attributes.
                 doc.LoadXml(resp_buffer)
                 resp_buffer = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
-                If countOfSalesReps > 0 Then
+                If countOfChangedTaxCodes > 0 Then
                     ' Size in KB of the JSON as ASCII bytes; Math.Round rounds halves to even,
                     ' e.g. 2,560 bytes gives 2 and 3,584 gives 4. Delete-only batches skip this
                     ' and send dataSize=0.
                     resp_size_kb = Math.Round((System.Text.Encoding.ASCII.GetByteCount(resp_buffer) / 1024), 0)
-                    WriteLog("Serialized " + CStr(countOfSalesReps) + " tax code records, " + CStr(resp_size_kb) + " kilobytes.", False)
+                    WriteLog("Serialized " + CStr(countOfChangedTaxCodes) + " tax code records, " + CStr(resp_size_kb) + " kilobytes.", False)
                 Else
-                    WriteLog("Serialized " + CStr(countOfSalesRepsDel) + " deleted records.", False)
+                    WriteLog("Serialized " + CStr(countOfDeletedTaxCodes) + " deleted records.", False)
                 End If
 
             Else
@@ -189,7 +189,7 @@ Module tax_sync
             Dim sb_job_string As String
             Dim prog_vis As Visibility
             ' Delete-only batches hide the pending badge and show a different status line.
-            If countOfSalesReps > 0 Then
+            If countOfChangedTaxCodes > 0 Then
                 sb_job_string = "Uploading data..."
                 prog_vis = Visibility.Visible
             Else
@@ -199,7 +199,7 @@ Module tax_sync
 
             ' Adds to the running total for the job, which may span several entity syncs.
             syncJobTotRecords = syncJobTotRecords + countOfTaxAjusted
-            mainWin.setQBPendingBadge(mainWin.badgeTaxMods, prog_vis, countOfSalesReps)
+            mainWin.setQBPendingBadge(mainWin.badgeTaxMods, prog_vis, countOfChangedTaxCodes)
 
             ' A single-entity sync creates its own job; otherwise the syncJob already set by the
             ' caller is used.
@@ -212,7 +212,7 @@ Module tax_sync
 
             ' singleSync is concatenated as "True" or "False"; lastSync carries the Unix time read
             ' before the query.
-            Dim syncUrl As String = syncAPIEndpoint & "qbSalesTaxCodes" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfSalesReps & "&delCount=" & countOfSalesRepsDel
+            Dim syncUrl As String = syncAPIEndpoint & "qbSalesTaxCodes" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfChangedTaxCodes & "&delCount=" & countOfDeletedTaxCodes
 
             Dim jsonResp = uploadData(syncUrl, resp_buffer, "Tax Codes")
 
@@ -233,7 +233,7 @@ Module tax_sync
 
                 mainWin.setCardBackground(mainWin.cardTax, True)
 
-                mainWin.setQBPendingBadge(mainWin.badgeTaxMods, Visibility.Visible, countOfSalesReps)
+                mainWin.setQBPendingBadge(mainWin.badgeTaxMods, Visibility.Visible, countOfChangedTaxCodes)
 
                 'Reset icon status
                 mainWin.setMDIconAttr(mainWin.taxProcIcon, PackIconKind.ClockCheck, Brushes.DarkGreen, Visibility.Visible)
@@ -262,7 +262,7 @@ Module tax_sync
                 mainWin.setTextBlockAttr(mainWin.txtNextSync, Visibility.Hidden, "Sync In Progress", Brushes.Red)
             Else
 
-                mainWin.setQBPendingBadge(mainWin.badgeTaxMods, Visibility.Hidden, countOfSalesReps)
+                mainWin.setQBPendingBadge(mainWin.badgeTaxMods, Visibility.Hidden, countOfChangedTaxCodes)
                 mainWin.setMDIconAttr(mainWin.taxProcIcon, PackIconKind.ClockCheck, Brushes.Blue, Visibility.Hidden)
                 mainWin.setTextBlockAttr(mainWin.taxProcStatusText, Visibility.Visible, "", Brushes.Red)
 

@@ -61,8 +61,8 @@ Module term_sync
 
         '-----
         Dim countOfTerms As Integer = 0
-        Dim countOfSalesReps As Integer = 0
-        Dim countOfSalesRepsDel As Integer = 0
+        Dim countOfChangedTerms As Integer = 0
+        Dim countOfDeletedTerms As Integer = 0
         '-----
 
         Dim requestMsgSet As IMsgSetRequest = SessionManager.CreateMsgSetRequest("US", QBXMLMajorVersion, QBXMLMinorVersion)
@@ -122,19 +122,19 @@ Module term_sync
             ' A Nothing Detail makes Count throw; the empty Catch keeps the count at 0 so an empty
             ' result counts as no changes.
             Try
-                countOfSalesReps = data_list.Count
+                countOfChangedTerms = data_list.Count
             Catch ex As Exception
             End Try
 
             response = responseMsgSet.ResponseList.GetAt(1)
             del_list = CType(response.Detail, IListDeletedRetList)
             Try
-                countOfSalesRepsDel = del_list.Count
+                countOfDeletedTerms = del_list.Count
             Catch ex As Exception
             End Try
 
             ' Total of changed and deleted terms; anything above 0 is uploaded.
-            countOfTerms = countOfSalesReps + countOfSalesRepsDel
+            countOfTerms = countOfChangedTerms + countOfDeletedTerms
 
             If countOfTerms > 0 Then
                 'some records to sync
@@ -143,13 +143,13 @@ Module term_sync
                 ' Converts the entire response, both lists and status attributes, into JSON.
                 doc.LoadXml(resp_buffer)
                 resp_buffer = JsonConvert.SerializeXmlNode(doc, Newtonsoft.Json.Formatting.None)
-                If countOfSalesReps > 0 Then
+                If countOfChangedTerms > 0 Then
                     ' Rounded ASCII size in KB, halves to even, e.g. 1,536 bytes gives 2. Only set
                     ' when changed terms exist, so delete-only uploads send dataSize=0.
                     resp_size_kb = Math.Round((System.Text.Encoding.ASCII.GetByteCount(resp_buffer) / 1024), 0)
-                    WriteLog("Serialized " + CStr(countOfSalesReps) + " payment terms records, " + CStr(resp_size_kb) + " kilobytes.", False)
+                    WriteLog("Serialized " + CStr(countOfChangedTerms) + " payment terms records, " + CStr(resp_size_kb) + " kilobytes.", False)
                 Else
-                    WriteLog("Serialized " + CStr(countOfSalesRepsDel) + " deleted records.", False)
+                    WriteLog("Serialized " + CStr(countOfDeletedTerms) + " deleted records.", False)
                 End If
 
             Else
@@ -177,7 +177,7 @@ Module term_sync
             Dim sb_job_string As String
             Dim prog_vis As Visibility
             ' Delete-only batches keep the pending badge hidden.
-            If countOfSalesReps > 0 Then
+            If countOfChangedTerms > 0 Then
                 sb_job_string = "Uploading data..."
                 prog_vis = Visibility.Visible
             Else
@@ -187,7 +187,7 @@ Module term_sync
 
             ' Running record total for the whole job, shared across entity syncs.
             syncJobTotRecords = syncJobTotRecords + countOfTerms
-            mainWin.setQBPendingBadge(mainWin.badgeTrmMods, prog_vis, countOfSalesReps)
+            mainWin.setQBPendingBadge(mainWin.badgeTrmMods, prog_vis, countOfChangedTerms)
 
             ' Only a single-entity sync makes a new job; otherwise the caller's syncJob supplies
             ' jobId.
@@ -198,7 +198,7 @@ Module term_sync
             mainWin.setMDIconAttr(mainWin.trmProcIcon, PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.trmProcStatusText, Visibility.Visible, sb_job_string, Brushes.Gray)
 
-            Dim syncUrl As String = syncAPIEndpoint & "qbTerms" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfSalesReps & "&delCount=" & countOfSalesRepsDel
+            Dim syncUrl As String = syncAPIEndpoint & "qbTerms" & "?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & resp_size_kb & "&lastSync=" & sync_time_now & "&recordCount=" & countOfChangedTerms & "&delCount=" & countOfDeletedTerms
 
             Dim jsonResp = uploadData(syncUrl, resp_buffer, "Payment Terms")
 
@@ -220,7 +220,7 @@ Module term_sync
 
                 mainWin.setCardBackground(mainWin.cardTrm, True)
 
-                mainWin.setQBPendingBadge(mainWin.badgeTrmMods, Visibility.Visible, countOfSalesReps)
+                mainWin.setQBPendingBadge(mainWin.badgeTrmMods, Visibility.Visible, countOfChangedTerms)
 
                 'Reset icon status
                 mainWin.setMDIconAttr(mainWin.trmProcIcon, PackIconKind.ClockCheck, Brushes.DarkGreen, Visibility.Visible)
@@ -249,7 +249,7 @@ Module term_sync
                 mainWin.setTextBlockAttr(mainWin.txtNextSync, Visibility.Hidden, "Sync In Progress", Brushes.Red)
             Else
 
-                mainWin.setQBPendingBadge(mainWin.badgeTrmMods, Visibility.Hidden, countOfSalesReps)
+                mainWin.setQBPendingBadge(mainWin.badgeTrmMods, Visibility.Hidden, countOfChangedTerms)
                 mainWin.setMDIconAttr(mainWin.trmProcIcon, PackIconKind.ClockCheck, Brushes.Blue, Visibility.Hidden)
                 mainWin.setTextBlockAttr(mainWin.trmProcStatusText, Visibility.Visible, "", Brushes.Red)
 
