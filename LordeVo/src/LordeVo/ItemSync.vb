@@ -49,7 +49,7 @@ Public NotInheritable Class ItemSync
         Dim intRecCount As Integer = 0
         Dim intRecCountBatch As Integer = 0
         Dim intRecCountDeletes As Integer = 0
-        Dim prevJSON As String = ""
+        Dim strIteratorID As String = ""
         Dim ct As Integer = 0
         Dim blnMore As Boolean = True
         Dim JSONData As String = ""
@@ -201,8 +201,8 @@ Public NotInheritable Class ItemSync
                     If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
                     Exit Sub
                 Else
-                    ' prevJSON holds the iterator ID for the next batch.
-                    prevJSON = .iteratorID
+                    ' strIteratorID holds the iterator ID for the next batch.
+                    strIteratorID = .iteratorID
                     ct = .iteratorRemainingCount
                 End If
                 ' The first batch is still saved below even when nothing remains after it.
@@ -247,7 +247,7 @@ Public NotInheritable Class ItemSync
         ' the latest iterator ID.
         While blnMore
             With itemQuery
-                .iteratorID.SetValue(prevJSON)
+                .iteratorID.SetValue(strIteratorID)
                 .iterator.SetValue(QBFC14Lib.ENiterator.itContinue)
             End With
             Try
@@ -263,7 +263,7 @@ Public NotInheritable Class ItemSync
                         If syncMain.singleSync = True And syncMain.blnAutoSyncEnabled = True Then syncMain.mainWin.resetAutoSync()
                         Exit Sub
                     End If
-                    prevJSON = .iteratorID
+                    strIteratorID = .iteratorID
                     ct = .iteratorRemainingCount
                     If ct = 0 Then
                         blnMore = False
@@ -325,12 +325,12 @@ Public NotInheritable Class ItemSync
 
         ' Left unassigned, this is Visibility.Visible, because Visible is the enum's zero value.
         ' The pending badge is therefore shown.
-        Dim hideBadgeVis As Visibility
+        Dim badgeVisibility As Visibility
         ' When any records, deletes included, were found, the sync time is not stored here. The
         ' card is marked as pending instead.
         If intRecCount > 0 Then
             syncMain.mainWin.setCardBackground(syncMain.mainWin.cardItm, True)
-            syncMain.mainWin.setQBPendingBadge(syncMain.mainWin.badgeItmMods, hideBadgeVis, intRecCount)
+            syncMain.mainWin.setQBPendingBadge(syncMain.mainWin.badgeItmMods, badgeVisibility, intRecCount)
             syncMain.mainWin.setMDIconAttr(syncMain.mainWin.itmProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudAlert, Brushes.DarkGreen, Visibility.Visible)
             syncMain.mainWin.setTextBlockAttr(syncMain.mainWin.itmProcStatusText, Visibility.Visible, "Sync Job Pending...", Brushes.Red)
         Else

@@ -902,17 +902,17 @@ Module customer_sync
                 xmlresp = wresp.ToXMLString
                 resp = wresp.ResponseList.GetAt(0)
 
-                Dim custetList = CType(resp.Detail, ICustomerRetList)
+                Dim custRetList = CType(resp.Detail, ICustomerRetList)
                 Try
-                    recordCount = custetList.Count
+                    recordCount = custRetList.Count
                 Catch ex As Exception
                 End Try
 
                 If recordCount > 0 Then
                     Dim i As Integer
                     Dim cust As ICustomerRet
-                    For i = 0 To custetList.Count - 1
-                        cust = custetList.GetAt(i)
+                    For i = 0 To custRetList.Count - 1
+                        cust = custRetList.GetAt(i)
                         updateItem = New BalUpdate
                         With updateItem
                             .recordId = cust.ListID.GetValue

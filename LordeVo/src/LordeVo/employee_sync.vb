@@ -270,9 +270,9 @@ Module employee_sync
         mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudDownload, Brushes.Green, Visibility.Visible)
         mainWin.setTextBlockAttr(mainWin.empProcStatusText, Visibility.Visible, msg, Brushes.Black)
 
-        Dim getData = System.Net.WebRequest.Create(syncAPIEndpoint + "qbEmployees")
+        Dim getRequest = System.Net.WebRequest.Create(syncAPIEndpoint + "qbEmployees")
 
-        With getData
+        With getRequest
             .Headers.Add("Authorization: " + sync_key)
             .Method = "Get"
             .Timeout = 10000
@@ -281,15 +281,15 @@ Module employee_sync
         Dim jsonResponse As String
 
         Try
-            Using objResponse As System.Net.WebResponse = getData.GetResponse, objReader As New System.IO.StreamReader(objResponse.GetResponseStream)
+            Using objResponse As System.Net.WebResponse = getRequest.GetResponse, objReader As New System.IO.StreamReader(objResponse.GetResponseStream)
                 jsonResponse = objReader.ReadToEnd
             End Using
-            getData = Nothing
+            getRequest = Nothing
         Catch e As Exception
             mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudDownload, Brushes.Green, Visibility.Hidden)
             mainWin.setTextBlockAttr(mainWin.empProcStatusText, Visibility.Visible, e.Message, Brushes.Red)
             mainWin.setVisPrg(mainWin.empPrg, Visibility.Hidden)
-            getData = Nothing
+            getRequest = Nothing
             WriteLog("Error retrieving employees: " + e.Message, False)
             Exit Sub
         End Try
@@ -507,9 +507,9 @@ Module employee_sync
 
         Dim reportStatus As HttpStatusCode
 
-        Dim postData = System.Net.WebRequest.Create(syncAPIEndpoint + "updateFeedback?dataType=emp")
+        Dim postRequest = System.Net.WebRequest.Create(syncAPIEndpoint + "updateFeedback?dataType=emp")
 
-        With postData
+        With postRequest
             .Headers.Add("Authorization: " + sync_key)
             .Method = "POST"
             .ContentType = "application/json"
@@ -518,13 +518,13 @@ Module employee_sync
         End With
 
         Try
-            Using reqStream As System.IO.Stream = postData.GetRequestStream()
+            Using reqStream As System.IO.Stream = postRequest.GetRequestStream()
                 reqStream.Write(byteArray, 0, byteArray.Length)
                 reqStream.Close()
             End Using
             Dim response As HttpWebResponse = Nothing
             Try
-                response = postData.GetResponse
+                response = postRequest.GetResponse
                 reportStatus = response.StatusCode
             Catch ex As System.Net.WebException
                 ' An HTTP error status is read from the exception's response. A failure with no
@@ -535,7 +535,7 @@ Module employee_sync
             End Try
 
             response.Close()
-            postData = Nothing
+            postRequest = Nothing
 
             ' Only 204 No Content counts as success. A 200 or any other code is reported as an
             ' error and the items are kept.
@@ -550,7 +550,7 @@ Module employee_sync
             mainWin.setMDIconAttr(mainWin.empProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
             mainWin.setTextBlockAttr(mainWin.empProcStatusText, Visibility.Visible, e.Message, Brushes.Red)
             WriteLog("updateFeedback Error: " + e.Message, False)
-            postData = Nothing
+            postRequest = Nothing
             Exit Sub
         End Try
 

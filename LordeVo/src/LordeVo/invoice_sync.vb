@@ -69,7 +69,7 @@ Module invoice_sync
         Dim inv_iterator_remainder As Integer = 0
         Dim run_query As Boolean = True
         Dim serialized_json As String = ""
-        Dim serialized_record_ids As Integer = 0
+        Dim dataSize As Integer = 0
         Dim last_record_serialized As Integer = 0
 
         ' Only a standalone run creates a new job. Secondary runs add their records to the syncJob
@@ -144,9 +144,9 @@ Module invoice_sync
 
                         ' Size in whole kilobytes, rounded half to even. For example, 1536 bytes
                         ' is 1.5 and becomes 2, while 2560 bytes is 2.5 and also becomes 2.
-                        serialized_record_ids = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
+                        dataSize = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
 
-                        WriteLog("Serialized " & inv_deleted_count & " deleted records, " & serialized_record_ids & " kilobytes.")
+                        WriteLog("Serialized " & inv_deleted_count & " deleted records, " & dataSize & " kilobytes.")
 
                     Else
                         WriteLog("No deleted records found")
@@ -174,7 +174,7 @@ Module invoice_sync
                 ' for changed invoices.
                 Dim uploadEndpoint As String = syncAPIEndpoint & "qbInvoices?jobId=" & syncJob.jobId _
                     & "&isSingle=" & singleSync _
-                    & "&dataSize=" & serialized_record_ids _
+                    & "&dataSize=" & dataSize _
                     & "&lastSync=" & syncThruUnixTime _
                     & "&recordCount=" & inv_deleted_count _
                     & "&isDeletes=true"
@@ -322,9 +322,9 @@ Module invoice_sync
                 'Save to local DB
                 saveDataLocal(syncJob.jobId, "inv", serialized_json, last_record_serialized, inv_count)
 
-                serialized_record_ids = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
+                dataSize = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
 
-                WriteLog("Serialized " & inv_count & " " & dataElements("inv").description & " records, " & serialized_record_ids & " kilobytes. " & inv_iterator_remainder & " to go!")
+                WriteLog("Serialized " & inv_count & " " & dataElements("inv").description & " records, " & dataSize & " kilobytes. " & inv_iterator_remainder & " to go!")
 
             Else
                 WriteLog("No records found")
@@ -419,9 +419,9 @@ Module invoice_sync
                     'Save to local DB
                     saveDataLocal(syncJob.jobId, "inv", serialized_json, last_record_serialized, inv_count)
 
-                    serialized_record_ids = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
+                    dataSize = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
 
-                    WriteLog("Serialized " & inv_count & " " & dataElements("inv").description & " records, " & serialized_record_ids & " kilobytes. " & inv_iterator_remainder & " to go!")
+                    WriteLog("Serialized " & inv_count & " " & dataElements("inv").description & " records, " & dataSize & " kilobytes. " & inv_iterator_remainder & " to go!")
 
                 Else
                     WriteLog("No records found")
@@ -629,7 +629,7 @@ Module invoice_sync
         Dim requestJson As String = JsonConvert.SerializeObject(invUpdateItems)
         ' ContentLength must equal the number of bytes written. It is taken from the UTF-8 bytes,
         ' not the string length.
-        Dim [sbyte] As Byte() = System.Text.Encoding.UTF8.GetBytes(requestJson)
+        Dim requestBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(requestJson)
 
         Dim request As WebRequest = WebRequest.Create(syncAPIEndpoint & "updateFeedback" & "?dataType=inv")
 
@@ -639,13 +639,13 @@ Module invoice_sync
             .Headers.Add("Authorization: " & sync_key)
             .Method = "POST"
             .ContentType = "application/json"
-            .ContentLength = [sbyte].Length
+            .ContentLength = requestBytes.Length
             .Timeout = 10000 '10 second timeout
         End With
 
         Try
             Using stream = request.GetRequestStream()
-                stream.Write([sbyte], 0, [sbyte].Length)
+                stream.Write(requestBytes, 0, requestBytes.Length)
                 stream.Close()
             End Using
 

@@ -29,7 +29,7 @@ Module journal_sync
         ' long-idle stored time is raised to it.
         Dim defaultSync As Date = DateAdd(DateInterval.Month, data_months * -1, Now)
         Dim defaultLastSync As DateTime = defaultSync
-        Dim filterByCreateDate As Boolean = False
+        Dim filterByTxnDate As Boolean = False
 
         If last_sync.ContainsKey(strDataType) Then
 
@@ -47,7 +47,7 @@ Module journal_sync
         ' True on the first run, or when the stored time was older than the data_months window.
         ' Entries are then selected by transaction date, so the whole window loads regardless of
         ' when entries were edited.
-        If lastSync = defaultLastSync Then filterByCreateDate = True
+        If lastSync = defaultLastSync Then filterByTxnDate = True
 
         Dim nowDate As Integer = UnixTime(Now)
 
@@ -60,7 +60,7 @@ Module journal_sync
         Dim QBDelJrnRequest As ITxnDeletedQuery = requestSet.AppendTxnDeletedQueryRq
 
         With QBJrnRequest
-            If filterByCreateDate = False Then
+            If filterByTxnDate = False Then
                 .ORTxnQuery.TxnFilter.ORDateRangeFilter.ModifiedDateRangeFilter.FromModifiedDate.SetValue(lastSync, False)
             Else
                 .ORTxnQuery.TxnFilter.ORDateRangeFilter.TxnDateRangeFilter.ORTxnDateRangeFilter.TxnDateFilter.FromTxnDate.SetValue(lastSync)

@@ -19,7 +19,7 @@ Module payment_method_sync
         Dim strXMLResponse As String
         Dim lastSyncTime As DateTime
         Dim endLastSyncTime As DateTime
-        Dim lastSyncTimePlus10 As DateTime
+        Dim lastSyncTimeMinus10 As DateTime
         Dim syncEndTime As Integer
 
         'Initialize our progress bars
@@ -39,16 +39,16 @@ Module payment_method_sync
         'Look up date/time of last successful sync
         If last_sync.ContainsKey(lastsync_key) Then
             'Get last sync date and subtract ten seconds from it so that we're sure to get everything during the export
-            lastSyncTimePlus10 = last_sync(lastsync_key)
-            lastSyncTimePlus10 = DateAdd(DateInterval.Second, -10, lastSyncTimePlus10)
+            lastSyncTimeMinus10 = last_sync(lastsync_key)
+            lastSyncTimeMinus10 = DateAdd(DateInterval.Second, -10, lastSyncTimeMinus10)
 
             'Replace last successful sync datetime if it turns out that the date going back 10 seconds is before the oldest date in QB
-            If lastSyncTimePlus10 < endLastSyncTime Then
-                lastSyncTimePlus10 = endLastSyncTime
+            If lastSyncTimeMinus10 < endLastSyncTime Then
+                lastSyncTimeMinus10 = endLastSyncTime
             End If
         Else
             'Add last sync datetime if it doesn't exist
-            lastSyncTimePlus10 = lastSyncTime
+            lastSyncTimeMinus10 = lastSyncTime
             ' A first run stores the floor date so the key exists later. The real sync time is
             ' only written by setSyncTime.
             last_sync.Add(lastsync_key, lastSyncTime)
@@ -71,13 +71,13 @@ Module payment_method_sync
         'Get new/modified payment methods
         With paymentMethodRq
             .ORPaymentMethodListQuery.PaymentMethodListFilter.ActiveStatus.SetValue(QBFC14Lib.ENActiveStatus.asAll)
-            .ORPaymentMethodListQuery.PaymentMethodListFilter.FromModifiedDate.SetValue(lastSyncTimePlus10)
+            .ORPaymentMethodListQuery.PaymentMethodListFilter.FromModifiedDate.SetValue(lastSyncTimeMinus10)
         End With
 
         'Get deleted payment methods
         With delPmdRq
             .ListDelTypeList.Add(QBFC14Lib.ENListDelType.ldtPaymentMethod)
-            .DeletedDateRangeFilter.FromDeletedDate.SetValue(lastSyncTimePlus10)
+            .DeletedDateRangeFilter.FromDeletedDate.SetValue(lastSyncTimeMinus10)
         End With
 
         paymentMethodRq = Nothing

@@ -50,7 +50,7 @@ Module payment_sync
         ' This is captured before any QuickBooks query, so changes made while this run is in
         ' progress fall after it and are picked up next time. It is stored locally only on the
         ' zero-record path; otherwise it travels to the server as lastSync.
-        Dim previousSyncTime As Integer = UnixTime(Now)
+        Dim thisSyncTime As Integer = UnixTime(Now)
 
         Dim requestMsgSet As QBFC14Lib.IMsgSetRequest
         Dim responseMsgSet As QBFC14Lib.IMsgSetResponse
@@ -70,7 +70,7 @@ Module payment_sync
 
         If account_id = 42520597 Then
             WriteLog("NOTE: Payment sync is skipped on this account (Example Customer).", False)
-            setSyncTime(lastSyncMetaName, previousSyncTime, Visibility.Hidden)
+            setSyncTime(lastSyncMetaName, thisSyncTime, Visibility.Hidden)
             mainWin.setQBPendingBadge(mainWin.badgePayMods, Visibility.Hidden, 0)
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, "", Brushes.Red)
@@ -167,7 +167,7 @@ Module payment_sync
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
                 ' Deletes are uploaded on their own, flagged isDeletes=true, before any modified
                 ' records are queried.
-                Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & deletedCount & "&isDeletes=true"
+                Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & thisSyncTime & "&recordCount=" & deletedCount & "&isDeletes=true"
 
                 Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, dataElements(elementName).descriptionPlural)
                 If ret.success = False Then
@@ -271,7 +271,7 @@ Module payment_sync
             uploadMessage = "Uploading data..."
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
-            Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
+            Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & thisSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
 
             Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, dataElements(elementName).descriptionPlural)
             If ret.success = False Then
@@ -359,7 +359,7 @@ Module payment_sync
                 uploadMessage = "Uploading data..."
                 mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Green, Visibility.Visible)
                 mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, uploadMessage, Brushes.Gray)
-                Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & previousSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
+                Dim url As String = syncAPIEndpoint & "qbPayments?jobId=" & syncJob.jobId & "&isSingle=" & singleSync & "&dataSize=" & data_size & "&lastSync=" & thisSyncTime & "&recordCount=" & detailCount & "&isDeletes=false"
 
                 Dim ret As Galdetec.Data.App.PostResult = uploadData(url, serialized_string, detailCount & dataElements(elementName).descriptionPlural)
                 If ret.success = False Then
@@ -379,14 +379,14 @@ Module payment_sync
 
 
         ' When anything was uploaded, the local sync time is left unchanged and the card shows a
-        ' pending job. Only a run with nothing to send stores previousSyncTime here.
+        ' pending job. Only a run with nothing to send stores thisSyncTime here.
         If recordCount > 0 Then
             mainWin.setCardBackground(mainWin.cardPay, True)
             mainWin.setQBPendingBadge(mainWin.badgePayMods, Visibility.Visible, recordCount)
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.ArrowUpBold, Brushes.DarkGreen, Visibility.Visible)
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, "Sync Job Pending...", Brushes.Red)
         Else
-            setSyncTime(lastSyncMetaName, previousSyncTime, Visibility.Hidden)
+            setSyncTime(lastSyncMetaName, thisSyncTime, Visibility.Hidden)
             mainWin.setQBPendingBadge(mainWin.badgePayMods, Visibility.Hidden, detailCount)
             mainWin.setMDIconAttr(mainWin.payProcIcon, MaterialDesignThemes.Wpf.PackIconKind.CloudUpload, Brushes.Blue, Visibility.Hidden)
             mainWin.setTextBlockAttr(mainWin.payProcStatusText, Visibility.Visible, "", Brushes.Red)
