@@ -62,7 +62,7 @@ Module invoice_sync
         'Deleted Query
         Dim inv_deleted_count As Integer = 0
 
-        'Inventory Query
+        'Invoice Query
         Dim inv_total_count As Integer = 0
         Dim inv_count As Integer = 0
         Dim inv_iterator_id As String = ""
@@ -319,7 +319,7 @@ Module invoice_sync
                 xmlDoc.LoadXml(responseXML)
 
                 serialized_json = JsonConvert.SerializeXmlNode(xmlDoc, Newtonsoft.Json.Formatting.None)
-                'Save to local DB
+                'Save to the local queue
                 saveDataLocal(syncJob.jobId, "inv", serialized_json, last_record_serialized, inv_count)
 
                 dataSize = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
@@ -416,7 +416,7 @@ Module invoice_sync
                     xmlDoc.LoadXml(responseXML)
 
                     serialized_json = JsonConvert.SerializeXmlNode(xmlDoc, Newtonsoft.Json.Formatting.None)
-                    'Save to local DB
+                    'Save to the local queue
                     saveDataLocal(syncJob.jobId, "inv", serialized_json, last_record_serialized, inv_count)
 
                     dataSize = Math.Round((System.Text.Encoding.ASCII.GetByteCount(serialized_json) / 1024), 0)
